@@ -6,7 +6,6 @@ Imports System.Diagnostics
 Imports System.Environment
 Imports System.IO
 Imports System.IO.Path
-Imports System.IO.FileInfo
 Imports System.IO.DirectoryInfo
 Imports System.Reflection
 Imports System.Text
