@@ -16,6 +16,12 @@ Public Class et7Exception
     Question
   End Enum
 
+  'エラー番号（呼び出し元が番号を名前で渡すもの）
+  Public Enum ERROR_CD
+    SUBJECT_LOAD_ERROR = 382
+    RESULT_LOAD_ERROR = 383
+  End Enum
+
   '<< ERROR_DIV + "-" + 000 >>
 
   Private vErrorDiv As ERROR_DIV = ERROR_DIV.Information
@@ -89,10 +95,10 @@ Public Class et7Exception
   ''' </summary>
   Public Sub New(ByVal pErrorDiv As ERROR_DIV,
                   ByVal pErrorNum As Integer,
-                  ByVal pIsRequireSupport As Boolean,
-                  ByVal pMessage As String,
-                  ByVal pIcon As MessageBoxIcon,
-                  ByVal pButtons As MessageBoxButtons,
+                  Optional ByVal pIsRequireSupport As Boolean = False,
+                  Optional ByVal pMessage As String = "",
+                  Optional ByVal pIcon As MessageBoxIcon = MessageBoxIcon.Information,
+                  Optional ByVal pButtons As MessageBoxButtons = MessageBoxButtons.OK,
                   Optional ByVal ex As Exception = Nothing)
 
     Me.New()

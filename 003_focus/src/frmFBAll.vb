@@ -695,7 +695,7 @@ Partial Public Class frmFBAll
             ' error is rethrown.
             Enabled = False
 
-            wStudents = fbTestItem.getTestedStudents(conn, vTestInfo.TestCode, Nothing)
+            wStudents = fbTestItem.getTestedStudents(conn, vTestInfo.TestCode)
             wQuestions = getSelectedQuestions()
 
             If chkPrintName.Checked Then
@@ -923,7 +923,7 @@ Partial Public Class frmFBAll
             If chkPrintName.Checked Then
                 ' When names are printed, the count shows the number of examinees and is locked.
                 ' Unchecking the box resets the count to 1.
-                numPrintCount.Value = fbTestItem.getTestedStudents(conn, vTestInfo.TestCode, Nothing).Count
+                numPrintCount.Value = fbTestItem.getTestedStudents(conn, vTestInfo.TestCode).Count
             Else
                 numPrintCount.Value = 1
             End If

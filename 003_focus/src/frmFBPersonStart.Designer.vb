@@ -254,7 +254,7 @@ Partial Class frmFBPersonStart
         'btnSelectAll
         '
         Me.btnSelectAll.BackColor = System.Drawing.Color.Silver
-        Me.btnSelectAll.ClickMode = lsSelectAllButton.lsSelectAllButton.CLICK_MODE.SelectAll
+        Me.btnSelectAll.ClickMode = lsSelectAllButton.lsSelectAllButton.CLICK_MODE.AllSelect
         Me.btnSelectAll.Dock = System.Windows.Forms.DockStyle.Right
         Me.btnSelectAll.ForeColor = System.Drawing.Color.DarkBlue
         Me.btnSelectAll.ListView = Me.lstPerson

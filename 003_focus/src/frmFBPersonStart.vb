@@ -181,7 +181,7 @@ Public Class frmFBPersonStart
             Me.lstPerson.Items.Clear()
 
             'テストを行った生徒を取得
-            For Each pers As students.studentItem In pItem.getTestedStudents(conn, Nothing)
+            For Each pers As students.studentItem In pItem.getTestedStudents(conn)
                 ' The same column rule applies here: blank first column, then grade, person
                 ' number, name.
                 Dim itm As New ListViewItem()

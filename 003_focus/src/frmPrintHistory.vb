@@ -2,7 +2,7 @@ Imports focus.forms
 Imports focus.forms.modFormCommon
 Imports focus.students
 Imports focus.prints
-Imports lsListViewZweite.ListViewItemComparer
+Imports drabeTia.ListViewItemComparer
 
 Public Class frmPrintHistory
     Private Const DATA_NONE As String = "－"

@@ -7,6 +7,8 @@ Imports System.Text
 Imports System.Linq
 Imports System.Printing
 Module modCommon
+	Friend Const FILE_PASS_SYSTEM_XML As String = "\focus.xml"
+	Friend Const FILE_PASS_DB As String = "\focus.dat"
 
     ''' <summary>
     ''' アプリケーションタイトルを取得する関数
@@ -697,6 +699,23 @@ Module modCommon
             Throw New et7Exception(et7Exception.ERROR_DIV.Critical, 381, False, "pdfファイルを表示するプログラムを検索する際、エラーが発生しました。" + ex.Message, MessageBoxIcon.Error, MessageBoxButtons.OK, Nothing)
         End Try
     End Function
+
+	''' <summary>
+	''' Null処理
+	''' </summary>
+	''' <param name="Value"></param>
+	''' <returns></returns>
+	''' <remarks></remarks>
+	Public Function ReplaceNull(ByVal Value As Object) As String
+		If Value Is Nothing Then Return ""
+		If Value Is System.DBNull.Value Then Return ""
+		Return CType(Value, String)
+	End Function
+	Public Function ReplaceNull(ByVal Value As Object, ByVal ExchangeTo As Long) As Long
+		If Value Is Nothing Then Return ExchangeTo
+		If Value Is System.DBNull.Value Then Return ExchangeTo
+		Return CType(Value, Long)
+	End Function
 
     ''' <summary>
     ''' オブジェクトを解放する

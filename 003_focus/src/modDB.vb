@@ -264,7 +264,28 @@ Module modDB
 		End Try
 	End Function
 
-	Public Sub DestroyDB(ByVal pDr As OleDb.OleDbDataReader, ByVal pCmd As OleDb.OleDbCommand, Optional ByVal pTr As OleDb.OleDbTransaction = Nothing)
+	''' <summary>
+	''' OleDbDataReaderから型引数の型で値を取得する
+	''' </summary>
+	Public Function getDataFromDataReader(Of T)(ByVal pDr As OleDb.OleDbDataReader, ByVal pName As String, ByVal isIgnoreNull As Boolean, ByVal DefaultValue As T) As T
+		Try
+			If IsDBNull(pDr.Item(pName)) Then
+				If isIgnoreNull = True Then
+					Return DefaultValue
+				Else
+					Throw New et7Exception(et7Exception.ERROR_DIV.Critical, &HA, False, "フィールド[" & pName & "]に許容できないNull項目がありました。", MessageBoxIcon.Error, MessageBoxButtons.OK, Nothing)
+				End If
+			Else
+				Return CType(Convert.ChangeType(pDr.GetValue(pDr.GetOrdinal(pName)), GetType(T)), T)
+			End If
+		Catch ex As et7Exception
+			Throw ex
+		Catch ex As Exception
+			Throw New et7Exception(et7Exception.ERROR_DIV.Critical, &HB, False, "getDataFromDataReaderにてグローバルエラーが発生しました。" & vbNewLine & ex.Message, MessageBoxIcon.Error, MessageBoxButtons.OK, Nothing)
+		End Try
+	End Function
+
+	Public Sub DestroyDB(Optional ByVal pDr As OleDb.OleDbDataReader = Nothing, Optional ByVal pCmd As OleDb.OleDbCommand = Nothing, Optional ByVal pTr As OleDb.OleDbTransaction = Nothing)
 		Try
 			If pTr IsNot Nothing Then
 				pTr.Dispose()

@@ -77,7 +77,7 @@ Public Class ListViewItemComparer
     ''' <param name="y">Object (ListViewItem)</param>
     ''' <returns>比較してあらわれた大小。
     '''  -1 = x &lt; y ; 0 = x == y ; 1 = x &gt; y </returns>
-    Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
+    Public Overridable Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
         ' 結果
         Dim ret As Integer = 0
         Dim icom As Long = 0
@@ -161,6 +161,8 @@ Public Class ListViewItemComparer
             Case Else
                 '上記以外の比較の場合、ここを呼ぶ
                 icom = specialCompare(_mode, x, y)
+                ' 比較不能はそのまま返し、派生クラスの Compare が自分で比較する
+                If icom = NOT_COMPARED Then Return NOT_COMPARED
         End Select
 
         ' 結果を比較し、返すべき値を _order (昇順降順) に基づき確定
@@ -203,5 +205,18 @@ Public Class ListViewItemComparer
         [Long] = 3
         FileLastWritten = 4
         TagInteger = 5
+        ' 以下は focus の一覧が使う名前と比較（Text・Int32・Date・Number は上の比較と同じ）
+        Text = [String]
+        Int32 = [Integer]
+        [Date] = DateTime
+        Number = [Long]
+        SchoolLevel = 6
+        NumberText = 7
+        SCHLVL_NAME_STU = 8
+        NAME = 9
+        TEMPLATEFILE_DATE_TIME = 10
+        MODE_PRINT_DATE = 11
+        MODE_PRINT_TARGET_SCHLVL = 12
+        MODE_PRINT_SUBJDIVSCTQ = 13
     End Enum
 End Class

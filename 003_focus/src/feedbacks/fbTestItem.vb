@@ -5,7 +5,7 @@ Imports focus.forms.modFormCommon
 Imports focus.students.studentCtrl
 Imports focus.students.studentItem
 Imports focus.students.schoolLevelItem
-Imports focus.students.schoolLevelClass
+Imports focus.students
 Imports System.IO
 Namespace feedbacks
 ''' <summary>

@@ -2,7 +2,7 @@ Namespace forms
 Public Class ListViewItemComparer
     Inherits lsListViewZweite.ListViewItemComparer
 
-    Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer
+    Public Overrides Function Compare(ByVal x As Object, ByVal y As Object) As Integer
 
         Dim ret As Integer = 0
         ret = MyBase.Compare(x, y)
@@ -27,6 +27,17 @@ Public Class ListViewItemComparer
                 Dim sX As String = CInt(pX.SchoolLevel.SchCode).ToString("00") & pX.SchoolLevel.Level.ToString("00") & pX.LnameKana & " " & pX.FnameKana
                 Dim sY As String = CInt(pY.SchoolLevel.SchCode).ToString("00") & pY.SchoolLevel.Level.ToString("00") & pY.LnameKana & " " & pY.FnameKana
                 diff = String.Compare(sX, sY)
+            Case ComparerMode.SchoolLevel
+                Dim pX As focus.students.studentItem = CType(itemX.Tag, focus.students.studentItem)
+                Dim pY As focus.students.studentItem = CType(itemY.Tag, focus.students.studentItem)
+                diff = String.Compare(CInt(pX.SchoolLevel.SchCode).ToString("00") & pX.SchoolLevel.Level.ToString("00"), _
+                                      CInt(pY.SchoolLevel.SchCode).ToString("00") & pY.SchoolLevel.Level.ToString("00"))
+            Case ComparerMode.NumberText
+                ' The number the text begins with first ("2組" before "10組"), then the text.
+                Dim tX As String = itemX.SubItems(_column).Text
+                Dim tY As String = itemY.SubItems(_column).Text
+                diff = Val(tX).CompareTo(Val(tY))
+                If diff = 0 Then diff = String.Compare(tX, tY)
             Case ComparerMode.NAME
                 Dim nameX As students.studentItem = CType(itemX.Tag, focus.students.studentItem)
                 Dim nameY As students.studentItem = CType(itemY.Tag, focus.students.studentItem)

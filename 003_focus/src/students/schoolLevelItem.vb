@@ -75,7 +75,7 @@ Namespace students
                 End Select
                 ' On a mismatch nothing is stored and the previous level is kept.
                 If isErrorFlg = True Then
-                    Throw New et7Exception(et7Exception.ERROR_DIV.SystemErr, 10, False, "学校と学年に整合性エラーがありました。学年=[" & CInt(SchCode).ToString & "] 学年=[" & value.ToString & "]", MessageBoxIcon.Exclamation, MessageBoxButtons.OK, Nothing)
+                    Throw New et7Exception(et7Exception.ERROR_DIV.Critical, 10, False, "学校と学年に整合性エラーがありました。学年=[" & CInt(SchCode).ToString & "] 学年=[" & value.ToString & "]", MessageBoxIcon.Exclamation, MessageBoxButtons.OK, Nothing)
                 End If
                 Me.vLevel = value
             End Set

@@ -556,7 +556,7 @@ Public Class studentCtrl
                                 ' Elementary grades run 1 to 6. Every other school code allows 1
                                 ' to 3. For example, school code 1 with grade 5 is rejected unless
                                 ' code 1 is ELEMENTARY_SCHOOL.
-                                If vSchCode = schoolLevelItem.SCHOOL_CODE.ELEMENTARY_SCHOOL Then
+                                If vSchCode = schoolLevelItem.SCHOOL_CODE.Primary Then
                                     '小学校6年まで
                                     If vSchLevel >= 1 AndAlso 6 >= vSchLevel Then
                                         vStudentItem.SchoolLevel = New schoolLevelItem(vSchCode, vSchLevel)

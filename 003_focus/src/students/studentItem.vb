@@ -479,7 +479,7 @@ Public Class studentItem
             ' Update, need it set.
             If Not IsDBNull(oDr("sch_code")) AndAlso Not IsDBNull(oDr("level_code")) Then
                 sli = New schoolLevelItem
-                sli.SchCode = modDB.getDataFromDataReader(oDr, "sch_code", False, schoolLevelItem.SCHOOL_CODE.None)
+                sli.SchCode = modDB.getDataFromDataReader(oDr, "sch_code", False, schoolLevelItem.SCHOOL_CODE.UnDefined)
                 sli.Level = modDB.getDataFromDataReader(oDr, "level_code", False, 0)
                 smb.SchoolLevel = sli
             Else

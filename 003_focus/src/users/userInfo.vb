@@ -162,9 +162,9 @@ Public Class userInfo
             dr = cmd.ExecuteReader
 
             If dr.Read = True Then
-                Me.UserName = getDataFromDataReader(dr, "name", , String.Empty)
-                Me.Authority = getDataFromDataReader(dr, "authority", , 0)
-                Me.StartCode = getDataFromDataReader(dr, "start_code", , 0)
+                Me.UserName = getDataFromDataReader(dr, "name", True, String.Empty)
+                Me.Authority = getDataFromDataReader(dr, "authority", True, 0)
+                Me.StartCode = getDataFromDataReader(dr, "start_code", True, 0)
             Else
                 Throw New et7Exception(et7Exception.ERROR_DIV.Warning, 6, , "ユーザー名またはパスワードが違います。", MessageBoxIcon.Exclamation, , Nothing)
             End If
