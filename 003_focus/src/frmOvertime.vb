@@ -1,27 +1,14 @@
 Option Explicit On
 
 ''' <summary>
-''' 使用期限を過ぎたときの案内（frmMain.isAuthorized が期限日を渡して表示し、focus は開始しない）。
+''' 使用期限を過ぎたときの案内（frmMain.isAuthorized が期限日を TimeLimit に渡して表示し、focus は
+''' 開始しない）。frmAlertFinishedTrial の画面に期限日入りの題名を出す。
 ''' </summary>
 Public Class frmOvertime
-
-    '使用期限
-    Private vTimeLimit As Date = Nothing
-
-    Public Property TimeLimit() As Date
-        Get
-            Return vTimeLimit
-        End Get
-        Set(ByVal Value As Date)
-            vTimeLimit = Value
-        End Set
-    End Property
+    Inherits frmAlertFinishedTrial
 
     Private Sub frmOvertime_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        'フォームタイトル設定
-        Me.Text = getAplTitle()
-        '使用期限の表示
-        Me.lblTitle.Text = "focusの使用期限（" & vTimeLimit.ToString("yyyy/MM/dd") & "）を過ぎました"
+        Me.lblTitle.Text = "focusの使用期限（" & Me.TimeLimit.ToString("yyyy/MM/dd") & "）を過ぎました"
     End Sub
 
 End Class
