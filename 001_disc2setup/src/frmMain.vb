@@ -121,7 +121,7 @@ Public Class frmMain
 
             If LsdtPath = String.Empty OrElse materialPath = String.Empty Then
                 ''公開フォルダーのパスを取得
-                If System.IO.File.Exists(commandItem.getWindowsDrive & "\focus\focus.mdb") = True Then
+                If System.IO.File.Exists(commandItem.getWindowsDrive & "\focus\focus-s.mdb") = True Then
                     ' Database errors are ignored so the defaults below still apply.
                     Try
                         vCon = ConnectToMDB(vCon, commandItem.getWindowsDrive & "\focus\focus-s.mdb")

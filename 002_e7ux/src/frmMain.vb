@@ -79,6 +79,9 @@ Public Class frmMain
 
         Dim sb As StringBuilder = Nothing
 
+        ' The update runs once: under Mono, Idle also fires inside the message boxes below.
+        RemoveHandler Application.Idle, AddressOf OnIdle
+
         Try
 
             'e7userx実行中チェック
@@ -196,7 +199,7 @@ CANCEL_UPDATE:
 
             ' Matches backup names shaped like "name.ver.xbk.exe". Files that cannot be deleted
             ' are left in place.
-            Dim progressFiles As String() = Directory.GetFiles(String.Concat(getProgramFilesFolder(String.Concat(getWindowsDrive(), "\")), "\focus\focus"), "*.*.*bk.exe", SearchOption.AllDirectories)
+            Dim progressFiles As String() = Directory.GetFiles(String.Concat(getProgramFilesFolder(String.Concat(getWindowsDrive(), "\")), "\", pSta_ROOT_PATH), "*.*.*bk.exe", SearchOption.AllDirectories)
 
             For Each progressFullPath In progressFiles
                 Try

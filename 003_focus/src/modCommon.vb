@@ -1044,7 +1044,7 @@ Module modCommon
             Using rk As RegistryKey = modCommon.getUserRegistory(pRegPath)
                 ' The value is written as a string, not a DWORD. Readers must convert it back, as
                 ' getRegistryData does.
-                rk.SetValue(pKeyName, pValue, RegistryValueKind.String)
+                rk.SetValue(pKeyName, pValue.ToString, RegistryValueKind.String)
             End Using
         Catch ex As Exception
             Throw ex

@@ -208,7 +208,7 @@ Public Class frmMain
 
             ' The count is stored as a string in the key's default value. getMissCount converts it
             ' back with CInt, and a non-numeric value falls back to 0.
-            oRegKey.SetValue("", pValue, Microsoft.Win32.RegistryValueKind.String)
+            oRegKey.SetValue("", pValue.ToString, Microsoft.Win32.RegistryValueKind.String)
         Catch ex As Exception
 
         End Try

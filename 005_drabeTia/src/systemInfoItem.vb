@@ -319,7 +319,7 @@ Public Class systemInfoItem
             Using vRegKey As Microsoft.Win32.RegistryKey = Me.getUserRegistory(pRegPath)
                 ' The value is stored as a string (REG_SZ), not as a DWORD. getRegistryData relies
                 ' on CInt to convert it back, and other readers see text such as "5".
-                vRegKey.SetValue(pKeyName, pValue, Microsoft.Win32.RegistryValueKind.String)
+                vRegKey.SetValue(pKeyName, pValue.ToString, Microsoft.Win32.RegistryValueKind.String)
             End Using
         Catch ex As Exception
             Throw ex

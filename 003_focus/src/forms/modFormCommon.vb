@@ -338,14 +338,14 @@ Namespace forms
                     rCrnt = f.WindowState
                 Else
                     rCrnt = FormWindowState.Normal
-                    reg.SetValue("Left", f.Left, RegistryValueKind.String)
-                    reg.SetValue("Top", f.Top, RegistryValueKind.String)
-                    reg.SetValue("Width", f.Width, RegistryValueKind.String)
-                    reg.SetValue("Height", f.Height, RegistryValueKind.String)
+                    reg.SetValue("Left", f.Left.ToString, RegistryValueKind.String)
+                    reg.SetValue("Top", f.Top.ToString, RegistryValueKind.String)
+                    reg.SetValue("Width", f.Width.ToString, RegistryValueKind.String)
+                    reg.SetValue("Height", f.Height.ToString, RegistryValueKind.String)
 
                 End If
 
-                reg.SetValue("State", CInt(rCrnt), RegistryValueKind.String)
+                reg.SetValue("State", CInt(rCrnt).ToString, RegistryValueKind.String)
 
                 ' Panel sizes are saved in every state, including maximized.
                 For Each p As System.Windows.Forms.Panel In getPanel(f)

@@ -214,14 +214,14 @@ Namespace dbItems
                     iState = f.WindowState
                 Else
                     iState = FormWindowState.Normal
-                    iKey.SetValue("Left", f.Left, Microsoft.Win32.RegistryValueKind.String)
-                    iKey.SetValue("Top", f.Top, Microsoft.Win32.RegistryValueKind.String)
-                    iKey.SetValue("Width", f.Width, Microsoft.Win32.RegistryValueKind.String)
-                    iKey.SetValue("Height", f.Height, Microsoft.Win32.RegistryValueKind.String)
+                    iKey.SetValue("Left", f.Left.ToString, Microsoft.Win32.RegistryValueKind.String)
+                    iKey.SetValue("Top", f.Top.ToString, Microsoft.Win32.RegistryValueKind.String)
+                    iKey.SetValue("Width", f.Width.ToString, Microsoft.Win32.RegistryValueKind.String)
+                    iKey.SetValue("Height", f.Height.ToString, Microsoft.Win32.RegistryValueKind.String)
                 End If
                 ' The state is stored as the enum's integer in string form and converted back on
                 ' load.
-                iKey.SetValue("State", CInt(iState), Microsoft.Win32.RegistryValueKind.String)
+                iKey.SetValue("State", CInt(iState).ToString, Microsoft.Win32.RegistryValueKind.String)
                 ' Panel sizes are saved on every close that gets this far, whether the form is
                 ' maximized or not.
                 For Each iComponent In getPanel(f)
