@@ -390,7 +390,7 @@ Namespace Global.SqliteStandIn
             If vTransaction IsNot Nothing Then c.Transaction = vTransaction.Sqlite
             c.CommandTimeout = CommandTimeout
             For i As Integer = 0 To names.Count - 1
-                c.Parameters.Add(New SqliteParameter(names(i), If(CType(vParameters(i), DbParameter).Value, DBNull.Value)))
+                c.Parameters.Add(New SqliteParameter(names(i), If(vParameters(i).Value, DBNull.Value)))
             Next
             Return c
         End Function
@@ -507,29 +507,28 @@ Namespace Global.SqliteStandIn
 
         ''' <summary>
         ''' The value as Mono.Data.Sqlite gives it for the column's declared type (INTEGER Int64,
-        ''' REAL Double, TEXT String, DATETIME DateTime, BIT Boolean). Mono.Data.Sqlite fails on a
-        ''' DATETIME column holding text it cannot parse or a number, and on a BIT column holding
-        ''' text: such a value is converted here from what is stored.
+        ''' REAL Double, TEXT String), but a BIT column gives Boolean and a DATETIME column Date read
+        ''' here from what is stored: Mono.Data.Sqlite reads the text 'True' in a BIT column as False
+        ''' and fails on a date stored as a number or as text other than ISO.
         ''' </summary>
         Public Overrides Function GetValue(ordinal As Integer) As Object
-            Try
-                Return vReader.GetValue(ordinal)
-            Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException
-                Dim stored As Object
-                Try
-                    stored = vReader.GetString(ordinal)
-                Catch notText As InvalidCastException
-                    stored = vReader.GetDouble(ordinal)
-                End Try
-                Select Case vReader.GetDataTypeName(ordinal).ToUpperInvariant()
-                    Case "DATE", "DATETIME"
-                        Return ToDate(stored)
-                    Case "BIT", "BOOL", "BOOLEAN", "YESNO"
-                        Return ToBoolean(stored)
-                    Case Else
-                        Return stored
-                End Select
-            End Try
+            If vReader.IsDBNull(ordinal) Then Return DBNull.Value
+            Select Case vReader.GetDataTypeName(ordinal).ToUpperInvariant()
+                Case "BIT", "BOOL", "BOOLEAN", "YESNO"
+                    Try
+                        Return vReader.GetDouble(ordinal) <> 0
+                    Catch stored As InvalidCastException
+                        Return ToBoolean(vReader.GetString(ordinal))
+                    End Try
+                Case "DATE", "DATETIME"
+                    Try
+                        Return ToDate(vReader.GetString(ordinal))
+                    Catch stored As InvalidCastException
+                        Return ToDate(vReader.GetDouble(ordinal))
+                    End Try
+                Case Else
+                    Return vReader.GetValue(ordinal)
+            End Select
         End Function
 
         Public Overrides Function GetValues(values() As Object) As Integer
