@@ -8,11 +8,13 @@ Public Class focusStartTests
         Dim vDrive As String = testEnv.SystemDrive()
         File.Delete(Path.Combine(vDrive, "focus", "focus-s.vxd"))
 
-        Using vWatcher As New dialogWatcher
-            Application.Run(New focus.frmMain())
+        testEnv.OnUiThread(Sub()
+                               Using vWatcher As New dialogWatcher
+                                   Application.Run(New focus.frmMain())
 
-            Assert.Contains(vWatcher.Messages, Function(m) m.StartsWith("<<E-003>>"))
-        End Using
+                                   Assert.Contains(vWatcher.Messages, Function(m) m.StartsWith("<<E-003>>"))
+                               End Using
+                           End Sub)
         Assert.False(File.Exists(Path.Combine(vDrive, "focus", "focus-s.vxd")))
     End Sub
 

@@ -1,4 +1,7 @@
+Imports System.Collections.Concurrent
 Imports System.IO
+Imports System.Runtime.ExceptionServices
+Imports System.Threading
 Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -9,6 +12,39 @@ Imports Xunit
 Public Module testEnv
 
     Private vDrive As String = Nothing
+    Private ReadOnly vUiWork As New BlockingCollection(Of Action)
+    Private vUiThread As Thread = Nothing
+
+    ''' <summary>
+    ''' Runs a test's forms on one thread for the whole run (xunit moves tests between threads, and
+    ''' the forms of one test must not meet the message loop of another), and rethrows its failure.
+    ''' </summary>
+    Public Sub OnUiThread(ByVal pAction As Action)
+        Dim vError As ExceptionDispatchInfo = Nothing
+        If vUiThread Is Nothing Then
+            vUiThread = New Thread(Sub()
+                                       For Each vWork As Action In vUiWork.GetConsumingEnumerable()
+                                           vWork()
+                                       Next
+                                   End Sub)
+            vUiThread.IsBackground = True
+            vUiThread.SetApartmentState(ApartmentState.STA)
+            vUiThread.Start()
+        End If
+        Using vDone As New ManualResetEventSlim
+            vUiWork.Add(Sub()
+                            Try
+                                pAction()
+                            Catch ex As Exception
+                                vError = ExceptionDispatchInfo.Capture(ex)
+                            Finally
+                                vDone.Set()
+                            End Try
+                        End Sub)
+            vDone.Wait()
+        End Using
+        If vError IsNot Nothing Then vError.Throw()
+    End Sub
 
     Public Function SystemDrive() As String
         If vDrive Is Nothing Then
@@ -18,5 +54,20 @@ Public Module testEnv
         End If
         Return vDrive
     End Function
+
+    ''' <summary>
+    ''' Makes a database file from a schema shipped with the program (db\*.sql beside the test),
+    ''' with sqlite3 as the README does.
+    ''' </summary>
+    Public Sub MakeDatabase(ByVal pPath As String, ByVal pSchema As String)
+        Directory.CreateDirectory(Path.GetDirectoryName(pPath))
+        File.Delete(pPath)
+        Dim vInfo As New ProcessStartInfo("sqlite3", """" & pPath & """") With {.UseShellExecute = False, .RedirectStandardInput = True}
+        Using vProcess As Process = Process.Start(vInfo)
+            vProcess.StandardInput.Write(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "db", pSchema)))
+            vProcess.StandardInput.Close()
+            vProcess.WaitForExit()
+        End Using
+    End Sub
 
 End Module

@@ -240,4 +240,17 @@ Public Class et7Exception
 
   End Function
 
+  ''' <summary>
+  ''' Shows a message that has no number of its own (shown as 000).
+  ''' </summary>
+  Public Function showMessage(ByVal pErrorDiv As ERROR_DIV,
+                  ByVal pMessage As String,
+                  ByVal pIcon As MessageBoxIcon,
+                  ByVal pButtons As MessageBoxButtons,
+                  ByVal ex As Exception) As DialogResult
+
+    Return Me.showMessage(pErrorDiv, 0, False, pMessage, pIcon, pButtons, ex)
+
+  End Function
+
 End Class

@@ -276,7 +276,8 @@ Module modDB
 					Throw New et7Exception(et7Exception.ERROR_DIV.Critical, &HA, False, "フィールド[" & pName & "]に許容できないNull項目がありました。", MessageBoxIcon.Error, MessageBoxButtons.OK, Nothing)
 				End If
 			Else
-				Return CType(Convert.ChangeType(pDr.GetValue(pDr.GetOrdinal(pName)), GetType(T)), T)
+				' An enum default (e.g. SCHOOL_CODE) reads its underlying number.
+				Return CType(Convert.ChangeType(pDr.GetValue(pDr.GetOrdinal(pName)), If(GetType(T).IsEnum, [Enum].GetUnderlyingType(GetType(T)), GetType(T))), T)
 			End If
 		Catch ex As et7Exception
 			Throw ex

@@ -42,6 +42,8 @@ Public Class frmMain
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         ' メッセージクラス
         oMsg = New et7Exception
+        ' ログ（Contruct が書き込む）
+        If oLog Is Nothing Then oLog = New utils.logCtrl(getWindowsDrive() & PATH_SEPARATOR & LOG_PATH, LOG_NAME)
         Me.Text = getAplTitle()
         AddHandler Application.Idle, AddressOf OnIdle
     End Sub

@@ -1251,12 +1251,12 @@ Public Class Contruct
             cmd = setDbParameter(cmd, "p_dp", CInt(getHashTable(Me.ContructInfo, "契約情報", "DP", True)))
             cmd = setDbParameter(cmd, "p_dj", CInt(getHashTable(Me.ContructInfo, "契約情報", "DJ", True)))
             cmd = setDbParameter(cmd, "p_dh", CInt(getHashTable(Me.ContructInfo, "契約情報", "DH", True)))
-            If CBool(getHashTable(Me.SubjectInfo, "教科情報", SUBJECT_CODE_KK.ToString(), False)) Then
+            If CBool(getHashTable(Me.SubjectInfo, "教科情報", SUBJECT_CODE_KK, False)) Then
                 cmd = setDbParameter(cmd, "p_kk", 1)
             Else
                 cmd = setDbParameter(cmd, "p_kk", 0)
             End If
-            If CBool(getHashTable(Me.SubjectInfo, "教科情報", SUBJECT_CODE_EK.ToString(), False)) Then
+            If CBool(getHashTable(Me.SubjectInfo, "教科情報", SUBJECT_CODE_EK, False)) Then
                 cmd = setDbParameter(cmd, "p_ek", 1)
             Else
                 cmd = setDbParameter(cmd, "p_ek", 0)
@@ -1318,6 +1318,71 @@ Public Class Contruct
         End Try
 
     End Sub
+
+#Region "初期データ（init_key.mdb）"
+    ''' <summary>
+    ''' インストールIDに該当する初期データ（t_contruct）から契約情報を作成します。
+    ''' </summary>
+    ''' <returns>該当データがない場合は Nothing</returns>
+    Public Shared Function getNewContruct(ByVal pConn As OleDbConnection, ByVal pInitKey As String) As Contruct
+        Dim cmd As OleDbCommand = Nothing
+        Dim dr As OleDbDataReader = Nothing
+        Dim ret As Contruct = Nothing
+
+        Try
+            cmd = pConn.CreateCommand()
+            cmd.CommandText = "SELECT * FROM t_contruct WHERE init_key = @p_init_key"
+            cmd = setDbParameter(cmd, "p_init_key", pInitKey)
+            dr = cmd.ExecuteReader()
+            If dr.Read() = False Then Return Nothing
+
+            ret = New Contruct
+            ret.UserInfo.Add("ID", getDataFromDataReader(dr, "id", False, String.Empty))
+            ret.UserInfo.Add("Passwd", getDataFromDataReader(dr, "passwd", False, String.Empty))
+            ret.UserInfo.Add("Name", getDataFromDataReader(dr, "name", True, String.Empty))
+            ret.ContructInfo.Add("isLimitedStudent", getDataFromDataReader(dr, "is_limited_student", True, 0))
+            ret.ContructInfo.Add("DP", getDataFromDataReader(dr, "dp", True, 0))
+            ret.ContructInfo.Add("DJ", getDataFromDataReader(dr, "dj", True, 0))
+            ret.ContructInfo.Add("DH", getDataFromDataReader(dr, "dh", True, 0))
+            ret.ContructInfo.Add("TrialDiv", getDataFromDataReader(dr, "trial_div", True, 0))
+            ret.SubjectInfo.Add(SUBJECT_CODE_KK, getDataFromDataReader(dr, "kk", True, False))
+            ret.SubjectInfo.Add(SUBJECT_CODE_EK, getDataFromDataReader(dr, "ek", True, False))
+            ret.SecurityInfo.Add("TimeLimit", getDataFromDataReader(dr, "time_limit", False, Date.MinValue).ToString("yyyy/MM/dd"))
+            ret.SecurityInfo.Add("ServicePack", getDataFromDataReader(dr, "sp_no", True, 0))
+            ret.SecurityInfo.Add("StudentOnly", getDataFromDataReader(dr, "student_only", True, 0))
+            Return ret
+        Catch ex As et7Exception
+            Throw ex
+        Catch ex As Exception
+            Throw New et7Exception(et7Exception.ERROR_DIV.Critical, 384, False, _
+                                    "初期データの取得時にエラーが発生しました。", _
+                                    MessageBoxIcon.Error, MessageBoxButtons.OK, ex)
+        Finally
+            DestroyDB(dr, cmd, Nothing)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' 初期データに契約情報ファイルの作成日時を記録します。
+    ''' </summary>
+    Public Sub setCreateDate(ByVal pConn As OleDbConnection, ByVal pInitKey As String)
+        Dim cmd As OleDbCommand = Nothing
+
+        Try
+            cmd = pConn.CreateCommand()
+            cmd.CommandText = "UPDATE t_contruct SET create_date = @p_create_date WHERE init_key = @p_init_key"
+            cmd = setDbParameter(cmd, "p_create_date", Now)
+            cmd = setDbParameter(cmd, "p_init_key", pInitKey)
+            cmd.ExecuteNonQuery()
+        Catch ex As Exception
+            Throw New et7Exception(et7Exception.ERROR_DIV.Critical, 385, False, _
+                                    "初期データの更新時にエラーが発生しました。", _
+                                    MessageBoxIcon.Error, MessageBoxButtons.OK, ex)
+        Finally
+            DestroyDB(Nothing, cmd, Nothing)
+        End Try
+    End Sub
+#End Region
 
 #Region "接続中MDBとのマッチング関連"
     Public Function isConnectiveMDB(ByVal path As String) As Boolean
