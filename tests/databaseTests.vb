@@ -1,21 +1,11 @@
-Imports System.IO
 Imports Xunit
 Imports focus.students
 
 Public Class databaseTests
 
-    ''' <summary>
-    ''' Opens a focus-s.mdb made from the shipped schema through focus's own ConnectToMDB.
-    ''' </summary>
-    Friend Shared Function connectNewDatabase() As Object
-        Dim vPath As String = Path.Combine(testEnv.SystemDrive(), "focus", "focus-s.mdb")
-        testEnv.MakeDatabase(vPath, "focus-s.sql")
-        Return focus.modDB.ConnectToMDB(Nothing, vPath)
-    End Function
-
     <Fact>
     Public Sub ConnectingRunsTheUpgradeOfOlderDatabases()
-        Dim vConn = connectNewDatabase()
+        Dim vConn = testEnv.StartBehindLicence()
         Try
             Dim vCmd = vConn.CreateCommand()
             vCmd.CommandText = "SELECT t_plan.display_seq, fb_period.period_sub_name, fb_period.average_correct FROM t_plan, fb_period"
@@ -27,7 +17,7 @@ Public Class databaseTests
 
     <Fact>
     Public Sub StudentWrittenByStudentItemReadsBackAndNumbersCountAsNumbers()
-        Dim vConn = connectNewDatabase()
+        Dim vConn = testEnv.StartBehindLicence()
         Try
             For Each vCode As String In {"9", "12"}
                 Dim vStudent As New studentItem With {.UnqCode = vCode, .Name = "生徒" & vCode, .ClassName = "2組", .SheetNo = 5,

@@ -8,18 +8,6 @@ Public Class disc2setupTests
 
     Private Const COMPLETE_MSG As String = "セットアップが完了しました。"
 
-    <Fact>
-    Public Sub FileCopyStepCopiesFromStartupFolderToSystemDrive()
-        Dim vDrive As String = testEnv.SystemDrive()
-        Directory.CreateDirectory(Path.Combine(Application.StartupPath, "setupsrc"))
-        File.WriteAllText(Path.Combine(Application.StartupPath, "setupsrc", "a.txt"), "step")
-
-        Dim vItem As disc2setup.commandItem = disc2setup.commandItem.createItem("FC,setupsrc\a.txt,fc\a.txt", New Label)
-        vItem.Execute()
-
-        Assert.Equal("step", File.ReadAllText(Path.Combine(vDrive, "fc", "a.txt")))
-    End Sub
-
     ''' <summary>
     ''' A setup run as the user starts it: setup.cfg beside the exe (here the test host's folder),
     ''' the public folders from m_config of focus-s.mdb, every two- and three-field step kind in file order.

@@ -56,6 +56,28 @@ Public Module testEnv
     End Function
 
     ''' <summary>
+    ''' Starts focus's jobs behind its licence check: sets what frmMain would have set (a new
+    ''' focus-s.mdb from the shipped schema connected through ConnectToMDB, the message and log
+    ''' objects, an empty contract, the public folders) and returns the connection.
+    ''' </summary>
+    Public Function StartBehindLicence() As Object
+        Dim vDrive As String = SystemDrive()
+        Dim vPath As String = Path.Combine(vDrive, "focus", "focus-s.mdb")
+        focus.modDB.DisconnectMDB(focus.modPublic.conn)
+        MakeDatabase(vPath, "focus-s.sql")
+        focus.modPublic.conn = focus.modDB.ConnectToMDB(Nothing, vPath)
+        focus.modPublic.oMsg = New focus.et7Exception
+        If focus.modPublic.oLog Is Nothing Then focus.modPublic.oLog = New focus.utils.logCtrl(vDrive & "\focus\log", "tests-YYYY-MM-DD-HH-MI-SS.log")
+        focus.modPublic.oSys = New focus.contructs.Contruct
+        focus.modPublic.tmpFiles = New ArrayList
+        focus.modPublic.LsdtPath = Path.Combine(vDrive, "plsdt")
+        focus.modPublic.MaterialPath = Path.Combine(vDrive, "focus資料")
+        Directory.CreateDirectory(focus.modPublic.LsdtPath)
+        Directory.CreateDirectory(focus.modPublic.MaterialPath)
+        Return focus.modPublic.conn
+    End Function
+
+    ''' <summary>
     ''' Makes a database file from a schema shipped with the program (db\*.sql beside the test),
     ''' with sqlite3 as the README does.
     ''' </summary>
