@@ -155,15 +155,6 @@ Public Class frmFeedbackImport
                     licenseFilePath = unzipFile
                 ElseIf (Path.GetDirectoryName(unzipFile).IndexOf("fkpo") > 0) AndAlso (Path.GetExtension(unzipFile) = ".pdf") Then
 
-                    ' If LsdtPath does not contain "fklsdt" after its first character, it is reset
-                    ' to fklsdt on the Windows drive.
-                    If LsdtPath.IndexOf("fklsdt") <= 0 Then
-                        LsdtPath = getWindowsDrive() + "\fklsdt"
-                        If Not Directory.Exists(LsdtPath) Then
-                            Directory.CreateDirectory(LsdtPath)
-                        End If
-                    End If
-
                     If Not Directory.Exists(LsdtPath + "\fkpo") Then
                         Directory.CreateDirectory(LsdtPath + "\fkpo")
                     End If

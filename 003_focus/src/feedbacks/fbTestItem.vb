@@ -1395,6 +1395,8 @@ Public Class fbTestItem
                                 Else
                                     If IsNumeric(vFields(idx + 14).Trim()) = True Then
                                         vResults.Add(CInt(vFields(idx + 14).Trim()))
+                                    Else
+                                        vResults.Add(0)
                                     End If
                                 End If
                             Next

@@ -535,6 +535,7 @@ Public Class studentCtrl
 
                             ' Only school codes 0 to 3 are accepted.
                             If vSchCode < 0 OrElse 3 < vSchCode Then
+                                vSchCode = -1
                                 vErrMsg = getImportError(vErrMsg, vIdx, "学校コードが正しくありません。")
                                 vIsNotImport = True
                             End If

@@ -24,9 +24,9 @@ Public Class studentItem
             sql = New System.Text.StringBuilder
 
             sql.Append("INSERT INTO t_student ( ")
-            sql.Append("unq_code,name,sch_code,level_code,class,sheet_no,sex ")
+            sql.Append("unq_code,name,sch_code,level_code,class,sheet_no,sex,room_code,school_code,school_name,person_code ")
             sql.Append(" ) VALUES ( ")
-            sql.Append("@p_unq_code,@p_name,@p_sch_code,@p_level_code,@p_class,@p_sheet_no,@sex ")
+            sql.Append("@p_unq_code,@p_name,@p_sch_code,@p_level_code,@p_class,@p_sheet_no,@sex,@p_room_code,@p_school_code,@p_school_name,@p_person_code ")
             sql.Append(" ) ")
             cmd = pConn.CreateCommand
             cmd.CommandText = sql.ToString
@@ -75,6 +75,10 @@ Public Class studentItem
             pCmd.Parameters.Add(New OleDbParameter("@p_class", ClassName))
             pCmd.Parameters.Add(New OleDbParameter("@p_sheet_no", SheetNo))
             pCmd.Parameters.Add(New OleDbParameter("@p_sex", sex))
+            pCmd.Parameters.Add(New OleDbParameter("@p_room_code", RoomCode))
+            pCmd.Parameters.Add(New OleDbParameter("@p_school_code", SchoolCode))
+            pCmd.Parameters.Add(New OleDbParameter("@p_school_name", SchoolName))
+            pCmd.Parameters.Add(New OleDbParameter("@p_person_code", PersonCode))
 
             Return pCmd
 

@@ -111,7 +111,7 @@ Namespace subjects
         ''' Minimum number of comma-separated fields a CSV row needs before importFromFeedback looks
         ''' at it.
         ''' </summary>
-        Private Const IMPORT_REVIEW_COUNT As Integer = 6
+        Private Const IMPORT_REVIEW_COUNT As Integer = 7
 #Region "クラス内変数宣言"
         Protected vSeqNo As Integer = 0
         Protected vRevSubjectCode As Integer = 0
