@@ -88,7 +88,6 @@ Partial Class frmDeleteStudents
         '
         'btnClose
         '
-        Me.btnClose.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.btnClose.FlatAppearance.BorderSize = 0
         Me.btnClose.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnClose.Image = CType(resources.GetObject("btnClose.Image"), System.Drawing.Image)
@@ -104,7 +103,6 @@ Partial Class frmDeleteStudents
         '
         'btnDelete
         '
-        Me.btnDelete.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.btnDelete.Enabled = False
         Me.btnDelete.FlatAppearance.BorderSize = 0
         Me.btnDelete.FlatStyle = System.Windows.Forms.FlatStyle.Flat

@@ -20,9 +20,9 @@ Public Class frmDeleteStudents
 
     Private Sub frmSelectedStudents_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
-            ' A button's DialogResult closes the dialog with CloseReason.None, and cancelling it
-            ' stops the delete button (DialogResult Cancel) from closing the dialog. Only Me.Close
-            ' and the window's own close button reach the limit check.
+            ' A close with CloseReason.None (a DialogResult set from code) is cancelled. The
+            ' buttons set no DialogResult (Mono closes a dialog for one as UserClosing, before the
+            ' click runs), so only Me.Close and the window's own close button reach the limit check.
             If e.CloseReason = CloseReason.None Then
                 e.Cancel = True
             Else
@@ -74,8 +74,8 @@ Public Class frmDeleteStudents
                 vlvSorter.ColumnModes = New lsListViewZweite.ListViewItemComparer.ComparerMode() _
                 {lsListViewZweite.ListViewItemComparer.ComparerMode.String, _
                  lsListViewZweite.ListViewItemComparer.ComparerMode.SchoolLevel, _
-                 lsListViewZweite.ListViewItemComparer.ComparerMode.Int32, _
                  lsListViewZweite.ListViewItemComparer.ComparerMode.String, _
+                 lsListViewZweite.ListViewItemComparer.ComparerMode.Int32, _
                  lsListViewZweite.ListViewItemComparer.ComparerMode.String}
                 lst.ListViewItemSorter = vlvSorter
             End If

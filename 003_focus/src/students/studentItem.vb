@@ -494,6 +494,7 @@ Public Class studentItem
             smb.SchoolCode = modDB.getDataFromDataReader(oDr, "school_code", True, String.Empty)
             smb.SchoolName = modDB.getDataFromDataReader(oDr, "school_name", True, String.Empty)
             smb.PersonCode = modDB.getDataFromDataReader(oDr, "person_code", True, String.Empty)
+            smb.IsActive = modDB.getDataFromDataReader(oDr, "is_active", True, True)
 
             Return smb
 
