@@ -498,8 +498,9 @@ Public Class frmMain
                 vIsEnableBackup = True
 
                 ' The loop repeats while the status is Continual or ResumeBase. In this method
-                ' only the student-count check sets a status that ends it; otherwise the status
-                ' left after each menu dialog decides whether the loop runs again.
+                ' only the student-count check and the child case set a status that ends it;
+                ' otherwise the status left after each menu dialog decides whether the loop runs
+                ' again.
                 While modPublic.SystemContinueStatus = modConst.SYSTEM_CONTINUE_STATUS.Continual _
                         OrElse modPublic.SystemContinueStatus = modConst.SYSTEM_CONTINUE_STATUS.ResumeBase
 
@@ -550,6 +551,8 @@ Public Class frmMain
                                 modPublic.fSplash.Close()
                                 modPublic.fSplash = DirectCast(modCommon.DestroyObject(modPublic.fSplash), frmSplash)
                             End If
+                            ' The program has no child-mode screen to show, so the start ends here.
+                            modPublic.SystemContinueStatus = modConst.SYSTEM_CONTINUE_STATUS.QuitNotConfirm
                     End Select
 
                 End While
