@@ -14,7 +14,7 @@
 -- The three run in one Try: t_plan must exist, or the failed first ALTER skips the other two.
 --
 -- Not here: t_user (users/userInfo.vb). frmLogin reads it from focus.dat beside the
--- program, not from this file.
+-- program, not from this file; its schema is focus-dat.sql.
 
 ------------------------------------------------------------------------------------------------
 -- Settings
