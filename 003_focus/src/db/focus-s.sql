@@ -498,3 +498,19 @@ VALUES (0, '', '', '', '', 0, 0, 0, 0, 0, 0, 0, 500);
 -- The theme named by m_config.app_code. themeItem.getAppData raises warning 7 without it;
 -- AppearItem reads name with no NULL allowed. For theme 0 the colour columns are not read.
 INSERT INTO m_appearance (app_code, name) VALUES (0, '');
+
+------------------------------------------------------------------------------------------------
+-- Rows the review forms need (frmFBAll, frmFBPerson, frmFBClass)
+------------------------------------------------------------------------------------------------
+
+-- The symbol thresholds. Settings, not imported data: the code reads the first row and only
+-- ever UPDATEs it (fbResultSymbol.setData, no INSERT anywhere), and the review forms fail in
+-- their Load without it (fbResultSymbol.getData returns Nothing). A rate up to rate_bad shows
+-- ×, up to rate_normal △, above it ◯; fbRateItem.getRate counts a rate above rate_good as
+-- Unknown, so rate_good is 100. 30 and 60 are the review range the forms start with
+-- (frmFBAll INITIAL_RESULT_FROM/TO). The level names have no reader and stay NULL.
+INSERT INTO fb_rate (rate_good, rate_normal, rate_bad) VALUES (100, 60, 30);
+
+-- The review rate. Read from the first row (0 without one) and saved by frmFBClass on close
+-- with an UPDATE only, which changes nothing without a row. 0 is what an empty table reads as.
+INSERT INTO fb_config (review_rate) VALUES (0);
