@@ -618,6 +618,7 @@ Partial Class frmFBAll
         'btnPrintAll
         '
         Me.btnPrintAll.BackColor = System.Drawing.Color.Silver
+        Me.btnPrintAll.ContextMenuStrip = Me.cmnPrint
         Me.btnPrintAll.Dock = System.Windows.Forms.DockStyle.Right
         Me.btnPrintAll.Font = New System.Drawing.Font("MS UI Gothic", 12!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128,Byte))
         Me.btnPrintAll.ForeColor = System.Drawing.Color.DarkBlue
@@ -633,6 +634,7 @@ Partial Class frmFBAll
         'btnPrintPreview
         '
         Me.btnPrintPreview.BackColor = System.Drawing.Color.Silver
+        Me.btnPrintPreview.ContextMenuStrip = Me.cmnPreview
         Me.btnPrintPreview.Dock = System.Windows.Forms.DockStyle.Right
         Me.btnPrintPreview.Font = New System.Drawing.Font("MS UI Gothic", 12!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128,Byte))
         Me.btnPrintPreview.ForeColor = System.Drawing.Color.DarkBlue

@@ -774,6 +774,18 @@ Partial Public Class frmFBAll
     End Function
 
     Private Sub addPrintHistory(ByVal pQA As questionItem.QA)
+        Try
+            ' 印刷したプリントごとに、テストの学年を対象として部数とともに記録する
+            For Each wQ As questionItem In getSelectedQuestions()
+                If questionItem.getPDFpath(conn, wQ, pQA) <> String.Empty Then
+                    Call New historyItem(conn, Now, wQ, pQA, vTestInfo.TestHeader.SchLvl, String.Empty, New teacherItem, CInt(numPrintCount.Value), vTestInfo.TestCode).addData(conn)
+                End If
+            Next
+        Catch insEx As et7Exception
+            Throw insEx
+        Catch ex As Exception
+            Throw ex
+        End Try
     End Sub
 
 #End Region

@@ -651,6 +651,7 @@ Partial Class frmFBClass
         'btnPrintAll
         '
         Me.btnPrintAll.BackColor = System.Drawing.Color.Silver
+        Me.btnPrintAll.ContextMenuStrip = Me.cmnPrint
         Me.btnPrintAll.Dock = System.Windows.Forms.DockStyle.Right
         Me.btnPrintAll.Font = New System.Drawing.Font("MS UI Gothic", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.btnPrintAll.ForeColor = System.Drawing.Color.DarkBlue
@@ -666,6 +667,7 @@ Partial Class frmFBClass
         'btnPrintPreview
         '
         Me.btnPrintPreview.BackColor = System.Drawing.Color.Silver
+        Me.btnPrintPreview.ContextMenuStrip = Me.cmnPreview
         Me.btnPrintPreview.Dock = System.Windows.Forms.DockStyle.Right
         Me.btnPrintPreview.Font = New System.Drawing.Font("MS UI Gothic", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.btnPrintPreview.ForeColor = System.Drawing.Color.DarkBlue

@@ -380,7 +380,7 @@ Public Class frmFBClass
             Else
                 btnPrintPreview.Enabled = False
             End If
-            btnPrintAll.Enabled = vSelectedPrintCount > 0
+            btnPrintAll.Enabled = vPrintCount > 0
 
             ' Select-all is offered only while some row is unticked, and clear only while some row
             ' is ticked.
@@ -549,7 +549,7 @@ Public Class frmFBClass
     ''' <summary>
     ''' Builds one print job for the ticked worksheets. When names are printed, there is one item
     ''' per tested student for each worksheet. For example, 30 students and 4 worksheets give 120
-    ''' items. Otherwise there is one item per worksheet.
+    ''' items. Otherwise there is one item per worksheet in each of the numPrintCount sets.
     ''' </summary>
     Private Function getPrintPdfProcessor(ByVal pQA As focus.subjects.questionItem.QA) As focus.prints.pdfPrintProcessor
         Dim vProcessor As focus.prints.pdfPrintProcessor = Nothing
@@ -604,20 +604,22 @@ Public Class frmFBClass
                     Next
                 Next
             Else
-                '生徒名を印字しない場合
-                For Each vQuestion In vList
-                    vPrintingItem = Global.focus.prints.printCtrl.getPrintingParameterByQuesion(pQA, vQuestion, Nothing)
-                    If vPrintingItem IsNot Nothing Then
-                        'プリント生成
-                        vProcessor.Items.Add(vPrintingItem.getPrintableName(conn, Global.focus.prints.printItem.PRINTING_MODE.Print))
-                    End If
+                '生徒名を印字しない場合（印刷部数のセットを並べる）
+                For vSet As Integer = 1 To CInt(numPrintCount.Value)
+                    For Each vQuestion In vList
+                        vPrintingItem = Global.focus.prints.printCtrl.getPrintingParameterByQuesion(pQA, vQuestion, Nothing)
+                        If vPrintingItem IsNot Nothing Then
+                            'プリント生成
+                            vProcessor.Items.Add(vPrintingItem.getPrintableName(conn, Global.focus.prints.printItem.PRINTING_MODE.Print))
+                        End If
 
-                    If sBar.Value < sBar.Maximum Then
-                        sBar.Value += 1
-                    End If
-                    tsl.Text = "印刷の準備中です（" & sBar.Value.ToString() & " / " & sBar.Maximum.ToString() & "）"
+                        If sBar.Value < sBar.Maximum Then
+                            sBar.Value += 1
+                        End If
+                        tsl.Text = "印刷の準備中です（" & sBar.Value.ToString() & " / " & sBar.Maximum.ToString() & "）"
 
-                    System.Windows.Forms.Application.DoEvents()
+                        System.Windows.Forms.Application.DoEvents()
+                    Next
                 Next
             End If
             Return vProcessor
@@ -631,6 +633,24 @@ Public Class frmFBClass
         End Try
     End Function
     Private Sub addPrintHistory(ByVal pQA As focus.subjects.questionItem.QA)
+        Dim vPages As Integer = 0
+        Try
+            ' 印刷したプリントごとに、選ばれているクラスを対象として記録する
+            ' （枚数は、生徒名を印字した場合はクラスの受験者数、しない場合は印刷部数）
+            For Each vQuestion As focus.subjects.questionItem In getSelectedQuestions()
+                If Global.focus.subjects.questionItem.getPDFpath(conn, vQuestion, pQA) <> String.Empty Then
+                    For Each vClass As focus.students.schoolLevelClass In vClasses
+                        vPages = CInt(numPrintCount.Value)
+                        If chkPrintName.Checked Then vPages = fbTestItem.getTestedStudents(conn, vTestInfo.TestCode, New ArrayList({vClass}), Nothing).Count
+                        Call New Global.focus.prints.historyItem(conn, Now, vQuestion, pQA, vClass, vClass.ClassName, New Global.focus.students.teacherItem, vPages, vTestInfo.TestCode).addData(conn)
+                    Next
+                End If
+            Next
+        Catch oEx As et7Exception
+            Throw oEx
+        Catch ex As Exception
+            Throw ex
+        End Try
     End Sub
 
     Private Sub dgvPrint_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvPrint.CurrentCellChanged

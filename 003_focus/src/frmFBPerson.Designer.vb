@@ -583,6 +583,7 @@ Partial Class frmFBPerson
         'btnPrintAll
         '
         Me.btnPrintAll.BackColor = System.Drawing.Color.Silver
+        Me.btnPrintAll.ContextMenuStrip = Me.cmnPrint
         Me.btnPrintAll.Dock = System.Windows.Forms.DockStyle.Right
         Me.btnPrintAll.Font = New System.Drawing.Font("MS UI Gothic", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.btnPrintAll.ForeColor = System.Drawing.Color.DarkBlue
@@ -598,6 +599,7 @@ Partial Class frmFBPerson
         'btnPrintPreview
         '
         Me.btnPrintPreview.BackColor = System.Drawing.Color.Silver
+        Me.btnPrintPreview.ContextMenuStrip = Me.cmnPreview
         Me.btnPrintPreview.Dock = System.Windows.Forms.DockStyle.Right
         Me.btnPrintPreview.Font = New System.Drawing.Font("MS UI Gothic", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.btnPrintPreview.ForeColor = System.Drawing.Color.DarkBlue

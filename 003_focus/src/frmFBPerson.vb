@@ -770,7 +770,18 @@ Public Class frmFBPerson
     End Function
 
     Private Sub addPrintHistory(ByVal pQA As questionItem.QA)
-
+        Try
+            ' 印刷したプリントごとに、選ばれている生徒を対象として記録する
+            For Each lQuestion As questionItem In getSelectedQuestions()
+                If questionItem.getPDFpath(conn, lQuestion, pQA) <> String.Empty Then
+                    Call New prints.historyItem(conn, Now, lQuestion, pQA, getSelectedStudent().UnqCode, New students.teacherItem, 1, Me.vTestInfo.TestCode).addData(conn)
+                End If
+            Next
+        Catch ex As et7Exception
+            Throw ex
+        Catch ex As Exception
+            Throw ex
+        End Try
     End Sub
 
     Private Sub dgvPrint_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvPrint.CurrentCellChanged
