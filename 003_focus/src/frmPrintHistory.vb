@@ -202,7 +202,12 @@ Public Class frmPrintHistory
                     .SubItems.Add(oPrint.SectionName)
                     .SubItems.Add(oPrint.QuestionName)
                     .SubItems.Add(oPrint.PrintPages.ToString)
-                    .SubItems.Add(schoolLevelItem.getSchoolLevelName(oPrint.TargetSchLvl.SchCode, oPrint.TargetSchLvl.Level))
+                    ' A run without a target level (stored as 0) reads back with TargetSchLvl Nothing.
+                    If oPrint.TargetSchLvl Is Nothing Then
+                        .SubItems.Add(DATA_NONE)
+                    Else
+                        .SubItems.Add(schoolLevelItem.getSchoolLevelName(oPrint.TargetSchLvl.SchCode, oPrint.TargetSchLvl.Level))
+                    End If
                     .SubItems.Add(oPrint.TargetClassName)
                     If oPrint.TargetUnqCode = String.Empty Then
                         .SubItems.Add(DATA_NONE)
@@ -310,6 +315,18 @@ Public Class frmPrintHistory
             oMsg.showMessage(et7Exception.ERROR_DIV.Critical, 52, False, "エラーが発生しました。", MessageBoxIcon.Error, MessageBoxButtons.OK, ex)
         Finally
             vIsProcessing = False
+        End Try
+    End Sub
+
+    Private Sub dtpMonth_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpMonth.ValueChanged
+        Try
+            ' 指定された月の履歴を表示する
+            refreshList()
+
+        Catch et7 As et7Exception
+            et7.showMessage()
+        Catch ex As Exception
+            oMsg.showMessage(et7Exception.ERROR_DIV.Critical, 52, False, "エラーが発生しました。", MessageBoxIcon.Error, MessageBoxButtons.OK, ex)
         End Try
     End Sub
 

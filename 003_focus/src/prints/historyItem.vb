@@ -424,7 +424,7 @@ Namespace prints
 				If Not iSubject Is Nothing Then
 					vSubjectName = iSubject.Name
 				End If
-				iDivision = subjects.divisionItem.getDivisionData(pConn, pQuestion.SubjectCode, pQuestion.SchLvlCode)
+				iDivision = subjects.divisionItem.getDivisionData(pConn, pQuestion.SubjectCode, pQuestion.SchLvlCode, pQuestion.DivisionCode)
 				If Not iDivision Is Nothing Then
 					vDivisionName = iDivision.Name
 				End If
@@ -465,11 +465,9 @@ Namespace prints
 				If Not iSubject Is Nothing Then
 					vSubjectName = iSubject.Name
 				End If
-				iDivision = subjects.divisionItem.getDivisionData(pConn, pQuestion.SubjectCode, pQuestion.SchLvlCode)
+				iDivision = subjects.divisionItem.getDivisionData(pConn, pQuestion.SubjectCode, pQuestion.SchLvlCode, pQuestion.DivisionCode)
 				If Not iDivision Is Nothing Then
 					vDivisionName = iDivision.Name
-					' Unlike the class-target constructor, this one replaces the question's
-					' division code with the code of the division that was looked up.
 					vDivisionCode = iDivision.DivisionCode
 				End If
 				iSection = subjects.sectionItem.getData(pConn, pQuestion.SubjectCode, pQuestion.SchLvlCode, pQuestion.DivisionCode, pQuestion.SectionCode)
