@@ -67,7 +67,8 @@ Public Module testEnv
         MakeDatabase(vPath, "focus-s.sql")
         focus.modPublic.conn = focus.modDB.ConnectToMDB(Nothing, vPath)
         focus.modPublic.oMsg = New focus.et7Exception
-        If focus.modPublic.oLog Is Nothing Then focus.modPublic.oLog = New focus.utils.logCtrl(vDrive & "\focus\log", "tests-YYYY-MM-DD-HH-MI-SS.log")
+        ' a log of its own each time: one made in the same second may still be open
+        If focus.modPublic.oLog Is Nothing Then focus.modPublic.oLog = New focus.utils.logCtrl(vDrive & "\focus\log", "tests-" & Guid.NewGuid().ToString("N") & ".log")
         focus.modPublic.oSys = New focus.contructs.Contruct
         focus.modPublic.tmpFiles = New ArrayList
         focus.modPublic.LsdtPath = Path.Combine(vDrive, "plsdt")
