@@ -32,32 +32,50 @@ Public Class reviewTests
             seed(vConn)
             Dim vViewed As String = setHosts()
             Dim vBefore As String() = Nothing
-            testEnv.OnUiThread(Sub()
-                                   Using vWatcher As New dialogWatcher, vDriver As New formDriver(Of focus.frmFBAll)(
-                                       Sub(f)
-                                           f.numResultTo.Value = 60
-                                           f.numResultFrom.Value = 30
-                                           f.btnSelectionAll.PerformClick()
-                                           vSheets.AddRange(sheetNames(f.dgvPrint, f.colPrintQuestionName.Index))
-                                           tick(f.dgvPrint, 0, f.colPrintCheck.Index)
-                                           f.btnPrintPreview.PerformClick()
-                                           f.btnPrintPreview.ContextMenuStrip.Items("mnuPreviewA").PerformClick()
-                                           f.numPrintCount.Value = 2
-                                           vBefore = tempPdfs()
-                                           f.btnPrintAll.PerformClick()
-                                       End Sub)
-                                       Dim vStart As New focus.frmFBAllStart
-                                       vStart.Show()
-                                       vStart.lstTest.Items(0).Selected = True
-                                       vStart.btnStart.PerformClick()
-                                       vStart.Close()
-                                       vDriver.Check()
-                                       Assert.Equal({AGENT_MSG}, vWatcher.Messages.Select(AddressOf messageText))
-                                   End Using
-                               End Sub)
+            reviewWholeTest(Sub(f)
+                                f.numResultTo.Value = 60
+                                f.numResultFrom.Value = 30
+                                f.btnSelectionAll.PerformClick()
+                                vSheets.AddRange(sheetNames(f.dgvPrint, f.colPrintQuestionName.Index))
+                                tick(f.dgvPrint, 0, f.colPrintCheck.Index)
+                                f.btnPrintPreview.PerformClick()
+                                f.btnPrintPreview.ContextMenuStrip.Items("mnuPreviewA").PerformClick()
+                                f.numPrintCount.Value = 2
+                                vBefore = tempPdfs()
+                                f.btnPrintAll.PerformClick()
+                            End Sub, AGENT_MSG)
             Assert.Equal({"基本プリント"}, vSheets)
             assertStamped(vViewed, 1, 2)
             Assert.Equal(2, pageCount(mergedPdf(vBefore)))
+        Finally
+            endHosts(vConn)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' 解答を見る (the preview button's menu) previews the selected sheet, not the one that was
+    ''' selected when a tick last changed: sheet 1 ticked, sheet 2 selected, sheet 2's answer.
+    ''' </summary>
+    <Fact>
+    Public Sub AnswerPreviewShowsTheSelectedSheet()
+        Dim vConn = testEnv.StartBehindLicence()
+        Dim vSheets As New List(Of String)
+        Try
+            seed(vConn)
+            Dim vViewed As String = setHosts()
+            reviewWholeTest(Sub(f)
+                                f.numResultTo.Value = 100
+                                f.numResultFrom.Value = 0
+                                f.btnSelectionAll.PerformClick()
+                                vSheets.AddRange(sheetNames(f.dgvPrint, f.colPrintQuestionName.Index))
+                                tick(f.dgvPrint, 0, f.colPrintCheck.Index)
+                                f.dgvPrint.CurrentCell = f.dgvPrint.Rows(1).Cells(0)
+                                f.btnPrintPreview.ContextMenuStrip.Items("mnuPreviewA").PerformClick()
+                            End Sub)
+            Assert.Equal({"基本プリント", "比例プリント"}, vSheets)
+            Dim vFile As String = Directory.GetFiles(vViewed).Single()
+            Assert.Equal(2, pageCount(vFile))
+            Assert.Equal({"関数", "比例の式"}, stampedTexts(vFile))
         Finally
             endHosts(vConn)
         End Try
@@ -296,6 +314,24 @@ Public Class reviewTests
     End Sub
 
 #Region "helpers"
+
+    ''' <summary>
+    ''' Opens frmFBAll from its start form on the test, as the menu does, runs the steps on it and
+    ''' checks the messages shown (their text without the heading line).
+    ''' </summary>
+    Private Shared Sub reviewWholeTest(ByVal pSteps As Action(Of focus.frmFBAll), ParamArray pMessages() As String)
+        testEnv.OnUiThread(Sub()
+                               Using vWatcher As New dialogWatcher, vDriver As New formDriver(Of focus.frmFBAll)(pSteps)
+                                   Dim vStart As New focus.frmFBAllStart
+                                   vStart.Show()
+                                   vStart.lstTest.Items(0).Selected = True
+                                   vStart.btnStart.PerformClick()
+                                   vStart.Close()
+                                   vDriver.Check()
+                                   Assert.Equal(pMessages, vWatcher.Messages.Select(AddressOf messageText))
+                               End Using
+                           End Sub)
+    End Sub
 
     ''' <summary>
     ''' Plays the user of a form that its start form opens with ShowDialog, and the window manager

@@ -184,7 +184,7 @@ Public Class et7Exception
       ' With no log object, logging is skipped but the dialog is still shown.
       If oLog IsNot Nothing Then
 
-        msgb = Me.Message.Replace(vbCrLf, " ")
+        msgb = Me.et7Message.Replace(vbCrLf, " ")
         Select Case Me.ErrorDiv
           Case ERROR_DIV.Information
             alg = utils.logCtrl.LOG_ALIGN.laInfo
@@ -195,7 +195,7 @@ Public Class et7Exception
         End Select
         ' Question messages are shown but never written to the log.
         If Me.ErrorDiv <> ERROR_DIV.Question Then
-          oLog.Write(alg, Me.getErrorDiv & "-" & Me.ErrorNum.ToString("000") & " " & Me.Message)
+          oLog.Write(alg, Me.getErrorDiv & "-" & Me.ErrorNum.ToString("000") & " " & msgb)
         End If
 
       End If

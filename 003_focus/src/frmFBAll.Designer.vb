@@ -322,7 +322,7 @@ Partial Class frmFBAll
         Me.dgvPrint.MultiSelect = false
         Me.dgvPrint.Name = "dgvPrint"
         Me.dgvPrint.RowHeadersVisible = false
-        Me.dgvPrint.RowTemplate.Height = 21
+        Me.dgvPrint.RowTemplate.Height = 30
         Me.dgvPrint.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
         Me.dgvPrint.Size = New System.Drawing.Size(674, 472)
         Me.dgvPrint.TabIndex = 3
@@ -506,7 +506,7 @@ Partial Class frmFBAll
         Me.dgvResult.Location = New System.Drawing.Point(0, 39)
         Me.dgvResult.Name = "dgvResult"
         Me.dgvResult.RowHeadersVisible = false
-        Me.dgvResult.RowTemplate.Height = 21
+        Me.dgvResult.RowTemplate.Height = 30
         Me.dgvResult.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
         Me.dgvResult.Size = New System.Drawing.Size(520, 497)
         Me.dgvResult.TabIndex = 0

@@ -565,9 +565,8 @@ Partial Public Class frmFBAll
                 wQA = questionItem.QA.Answer
             End If
 
-            ' cmnPreview.Tag holds the question that dgvPrint_CellValueChanged took from the
-            ' selected row.
-            PreviewPrint(wQA, CType(cmnPreview.Tag, questionItem))
+            ' The selected row's sheet is previewed, as btnPrintPreview_Click does.
+            PreviewPrint(wQA, CType(dgvPrint.SelectedRows(0).Tag, questionItem))
 
         Catch insEx As et7Exception
             insEx.showMessage()

@@ -451,9 +451,8 @@ Public Class frmFBClass
             Else
                 vQA = Global.focus.subjects.questionItem.QA.Answer
             End If
-            ' cmnPreview.Tag is set in dgvPrint_CellValueChanged to the worksheet that was
-            ' selected when a tick last changed.
-            Call PreviewPrint(vQA, CType(cmnPreview.Tag, focus.subjects.questionItem))
+            ' The selected row's sheet is previewed, as btnPrintPreview_Click does.
+            Call PreviewPrint(vQA, CType(dgvPrint.SelectedRows(0).Tag, focus.subjects.questionItem))
         Catch oEx As et7Exception
             oEx.showMessage()
         Catch ex As Exception

@@ -345,7 +345,7 @@ Partial Class frmFBPerson
         Me.dgvPrint.MultiSelect = False
         Me.dgvPrint.Name = "dgvPrint"
         Me.dgvPrint.RowHeadersVisible = False
-        Me.dgvPrint.RowTemplate.Height = 21
+        Me.dgvPrint.RowTemplate.Height = 30
         Me.dgvPrint.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
         Me.dgvPrint.Size = New System.Drawing.Size(674, 482)
         Me.dgvPrint.TabIndex = 3
@@ -528,7 +528,7 @@ Partial Class frmFBPerson
         Me.dgvResult.Location = New System.Drawing.Point(0, 39)
         Me.dgvResult.Name = "dgvResult"
         Me.dgvResult.RowHeadersVisible = False
-        Me.dgvResult.RowTemplate.Height = 21
+        Me.dgvResult.RowTemplate.Height = 30
         Me.dgvResult.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
         Me.dgvResult.Size = New System.Drawing.Size(520, 507)
         Me.dgvResult.TabIndex = 0

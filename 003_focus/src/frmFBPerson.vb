@@ -613,8 +613,8 @@ Public Class frmFBPerson
             Else
                 pQA = questionItem.QA.Answer
             End If
-            ' cmnPreview.Tag holds the question stored by dgvPrint_CellValueChanged.
-            PreviewPrint(pQA, CType(Me.cmnPreview.Tag, questionItem))
+            ' The selected row's sheet is previewed, as btnPrintPreview_Click does.
+            PreviewPrint(pQA, CType(Me.dgvPrint.SelectedRows(0).Tag, questionItem))
         Catch ex As et7Exception
             ex.showMessage()
         Catch ex As Exception

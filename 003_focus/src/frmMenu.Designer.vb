@@ -328,6 +328,7 @@ Partial Class frmMenu
         Me.Controls.Add(Me.btnFeedback)
         Me.Controls.Add(Me.btnSelectPrint)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.KeyPreview = True
         Me.MaximizeBox = False
         Me.MaximumSize = New System.Drawing.Size(590, 510)
         Me.MinimumSize = New System.Drawing.Size(590, 510)

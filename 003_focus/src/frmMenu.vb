@@ -418,6 +418,11 @@ Public Class frmMenu
 
     End Sub
 
+    Private Sub frmMenu_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+        'Ctrl+F5：Acrobatのリフレッシュ
+        Call modFormCommon.refreshAcrobat(e)
+    End Sub
+
     Private Sub btnPoint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPoint.Click
         Try
             Using frm As frmPrintPoint = New frmPrintPoint
