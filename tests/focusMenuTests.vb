@@ -169,19 +169,29 @@ Public Class focusMenuTests
         clsConfig.setPrintProgramDiv(vConn, clsConfig.PRINT_PROGRAM_DIV.Auto, clsConfig.PRINT_PROGRAM_DIV.Standard)
         focus.modPublic.AcrobatStandardObject = Nothing
         Dim vFirst As Object = Nothing
+        ' Ctrl+F5 refreshes only where .pdf opens with Acrobat (the association, not m_config)
+        Dim vAcrobat As String = Path.Combine(testEnv.SystemDrive(), "Program Files", "Adobe", "Acrobat.exe")
+        Directory.CreateDirectory(Path.GetDirectoryName(vAcrobat))
+        File.WriteAllText(vAcrobat, "")
+        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(".pdf").SetValue("", "AcroExch.Document")
+        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("AcroExch.Document\shell\open\command").SetValue("", """" & vAcrobat & """ ""%1""")
 
-        testEnv.OnUiThread(Sub()
-                               Using vWatcher As New dialogWatcher, vMenu As New focus.frmMenu
-                                   vMenu.Show()
-                                   ' btnPersonal is hidden: its handler is called as its click calls it
-                                   GetType(focus.frmMenu).GetMethod("btnPersonal_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(vMenu, {vMenu.btnPersonal, EventArgs.Empty})
-                                   vFirst = focus.modPublic.AcrobatStandardObject
-                                   Using vRefresh As New focus.frmRefreshAcrobat
-                                       vRefresh.ShowDialog()
+        Try
+            testEnv.OnUiThread(Sub()
+                                   Using vWatcher As New dialogWatcher, vMenu As New focus.frmMenu
+                                       vMenu.Show()
+                                       ' btnPersonal is hidden: its handler is called as its click calls it
+                                       GetType(focus.frmMenu).GetMethod("btnPersonal_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(vMenu, {vMenu.btnPersonal, EventArgs.Empty})
+                                       vFirst = focus.modPublic.AcrobatStandardObject
+                                       Assert.True(vMenu.KeyPreview)
+                                       GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(vMenu, {New KeyEventArgs(Keys.Control Or Keys.F5)})
+                                       Assert.Empty(vWatcher.Messages)
                                    End Using
-                                   Assert.Empty(vWatcher.Messages)
-                               End Using
-                           End Sub)
+                               End Sub)
+        Finally
+            Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree(".pdf", False)
+            Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree("AcroExch.Document", False)
+        End Try
 
         Assert.Equal(focus.modConst.SYSTEM_CONTINUE_STATUS.ResumeBase, focus.modPublic.SystemContinueStatus)
         Assert.Equal("AcroExch.App", vFirst.GetType().FullName)

@@ -177,6 +177,7 @@ Partial Public Class frmFBAll
                 ' Cells must be added in the grid's column order, because setChkBox and the sort
                 ' handlers read them by column Index.
                 wRow = New DataGridViewRow
+                wRow.Height = dgvResult.RowTemplate.Height    '行の高さはグリッドの行テンプレートに合わせる
 
                 '大問名
                 wCell = New DataGridViewTextBoxCell
@@ -358,6 +359,7 @@ Partial Public Class frmFBAll
                         ' appears under the first period that reached it, in dgvResult row order.
                         If Not wKeyList.ContainsKey(wQuestion.Key) Then '連立方程式のように、複数回実施の小問でQuestionNameが１ではなく2のような値になっている場合を考慮
                             wRow = New DataGridViewRow
+                            wRow.Height = dgvPrint.RowTemplate.Height    '行の高さはグリッドの行テンプレートに合わせる
 
                             '大問名
                             wCell0 = New DataGridViewTextBoxCell

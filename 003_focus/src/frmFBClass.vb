@@ -141,6 +141,7 @@ Public Class frmFBClass
 
             For Each vPeriod As fbPeriodItem In vTestInfo.Periods
                 vRow = New DataGridViewRow()
+                vRow.Height = dgvResult.RowTemplate.Height    '行の高さはグリッドの行テンプレートに合わせる
                 'データの設定
                 Dim vBigNameCell As New DataGridViewTextBoxCell()
                 vBigNameCell.Value = vPeriod.PeriodBigName
@@ -261,6 +262,7 @@ Public Class frmFBClass
                         ' sections.
                         If Not vList.ContainsKey(vQuestion.Key) Then
                             vRow = New DataGridViewRow()
+                            vRow.Height = dgvPrint.RowTemplate.Height    '行の高さはグリッドの行テンプレートに合わせる
 
                             Dim vBigNameCell As New DataGridViewTextBoxCell()
                             vBigNameCell.Value = vPeriod.PeriodBigName

@@ -214,6 +214,7 @@ Public Class frmFBPerson
             Dim dtoPeriod As fbPeriodItem
             For Each dtoPeriod In Me.vTestInfo.Periods
                 lRow = New DataGridViewRow
+                lRow.Height = Me.dgvResult.RowTemplate.Height    '行の高さはグリッドの行テンプレートに合わせる
 
                 Dim tsCell As DataGridViewTextBoxCell
 
@@ -396,6 +397,7 @@ Public Class frmFBPerson
                         If Not lQuestions.ContainsKey(dtoQuestion.Key) Then
                             '行の作成
                             lRow = New DataGridViewRow
+                            lRow.Height = Me.dgvPrint.RowTemplate.Height    '行の高さはグリッドの行テンプレートに合わせる
 
                             Dim tsCellTestCode As DataGridViewTextBoxCell
                             Dim tsCellTestName As DataGridViewTextBoxCell
