@@ -54,6 +54,29 @@ Public Class disc2setupTests
     End Sub
 
     ''' <summary>
+    ''' A line that gives no step is passed over: the valid lines after it still run.
+    ''' </summary>
+    <Fact>
+    Public Sub SetupPassesOverALineThatGivesNoStep()
+        Dim vDrive As String = testEnv.SystemDrive()
+        Dim vSrc As String = Application.StartupPath
+        Try
+            prepare(vSrc, vDrive)
+            File.WriteAllText(Path.Combine(vSrc, "d2s-readme.txt"), "readme")
+            writeSetupCfg("XX,foo,bar", "FC,d2s-readme.txt,d2s\readme.txt")
+
+            Using vWatcher As New dialogWatcher
+                Application.Run(New disc2setup.frmMain)
+                Assert.Equal({COMPLETE_MSG}, vWatcher.Messages)
+            End Using
+
+            Assert.Equal("readme", File.ReadAllText(Path.Combine(vDrive, "d2s", "readme.txt")))
+        Finally
+            cleanUp(vSrc, vDrive)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A five-field line opens frmSelectDirectory while setup.cfg is read: an empty path is
     ''' refused, the chosen one gets \plsdt, is copied to and is recorded in focus-sdata.cfg.
     ''' </summary>
@@ -98,6 +121,30 @@ Public Class disc2setupTests
             Assert.True(File.Exists(Path.Combine(vDrive, "d2s", "cfglsdt", "l", "l.txt")))
             Assert.False(Directory.Exists(Path.Combine(vDrive, "d2s", "dblsdt")))
             Assert.True(File.Exists(Path.Combine(vDrive, "focus資料", "m", "m.txt")))
+        Finally
+            cleanUp(vSrc, vDrive)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A folder choice's record (section=folder\plsdt) holds "lsdt" but is not the lsdt line: the
+    ''' lsdt folder still comes from m_config.
+    ''' </summary>
+    <Fact>
+    Public Sub PublicFolderTakesOnlyItsOwnCfgLine()
+        Dim vDrive As String = testEnv.SystemDrive()
+        Dim vSrc As String = Application.StartupPath
+        Try
+            prepare(vSrc, vDrive)
+            File.WriteAllText(Path.Combine(vDrive, "focus", "focus-sdata.cfg"), "pubdata=" & vDrive & "\d2s\pub\plsdt" & vbCrLf)
+            makeConfigDB(vDrive & "\d2s\dblsdt", Nothing)
+            writeSetupCfg("LSDT,d2s-lsdt,l")
+
+            Using vWatcher As New dialogWatcher
+                Application.Run(New disc2setup.frmMain)
+            End Using
+
+            Assert.True(File.Exists(Path.Combine(vDrive, "d2s", "dblsdt", "l", "l.txt")))
         Finally
             cleanUp(vSrc, vDrive)
         End Try

@@ -25,20 +25,43 @@ Public Class e7uxTests
             File.WriteAllText(Path.Combine(vInstall, "focus.1.bk.exe"), "older")
             Registry.CurrentUser.CreateSubKey(FORMS_KEY & "\frmMain").Close()
 
-            Using vWatcher As New dialogWatcher
-                ' The completion box takes any answer; should a program of e7ux's list run on this
-                ' machine meanwhile, these cancel the update instead of retrying for ever.
-                vWatcher.Answers.Enqueue(DialogResult.Cancel)
-                vWatcher.Answers.Enqueue(DialogResult.Yes)
-                Application.Run(New e7ux.frmMain)
-                Assert.Equal({"プログラムのアップデートが完了しました。"}, vWatcher.Messages)
-            End Using
+            Assert.Equal({"プログラムのアップデートが完了しました。"}, runUpdate())
 
             Assert.Equal("new", File.ReadAllText(Path.Combine(vInstall, "focus.exe")))
             Assert.Equal("old", File.ReadAllText(Path.Combine(vInstall, "focus.2.bk.exe")))
             Assert.Equal("x", File.ReadAllText(Path.Combine(vInstall, "sub", "x.dll")))
             Assert.False(File.Exists(Path.Combine(vInstall, "focus.1.bk.exe")))
             Assert.Null(Registry.CurrentUser.OpenSubKey(FORMS_KEY))
+        Finally
+            If Directory.Exists(vBin) Then Directory.Delete(vBin, True)
+            File.Delete(vCfg)
+            If Directory.Exists(vInstall) Then Directory.Delete(vInstall, True)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' backup.cfg without a ver line: the replaced files are kept with the default suffix .bk.
+    ''' </summary>
+    <Fact>
+    Public Sub UpdateWithoutVersionKeepsBackupsWithTheDefaultSuffix()
+        Dim vInstall As String = Path.Combine(testEnv.SystemDrive(), "Program Files", "veldefen", "focus-s")
+        Dim vBin As String = Path.Combine(Application.StartupPath, "bin")
+        Dim vCfg As String = Path.Combine(Application.StartupPath, "backup.cfg")
+        Try
+            Directory.CreateDirectory(vBin)
+            File.WriteAllText(Path.Combine(vBin, "focus.exe"), "new")
+            File.WriteAllText(Path.Combine(vBin, "drabeTia.dll"), "newdll")
+            File.WriteAllText(vCfg, "reset=false" & vbCrLf)
+            Directory.CreateDirectory(vInstall)
+            File.WriteAllText(Path.Combine(vInstall, "focus.exe"), "old")
+            File.WriteAllText(Path.Combine(vInstall, "drabeTia.dll"), "olddll")
+
+            Assert.Equal({"プログラムのアップデートが完了しました。"}, runUpdate())
+
+            Assert.Equal("new", File.ReadAllText(Path.Combine(vInstall, "focus.exe")))
+            Assert.Equal("old", File.ReadAllText(Path.Combine(vInstall, "focus.bk.exe")))
+            Assert.Equal("olddll", File.ReadAllText(Path.Combine(vInstall, "drabeTia.bk.exe")))
+            Assert.False(File.Exists(Path.Combine(vInstall, "drabeTia.exe")))
         Finally
             If Directory.Exists(vBin) Then Directory.Delete(vBin, True)
             File.Delete(vCfg)
@@ -75,5 +98,17 @@ Public Class e7uxTests
             End Try
         End Using
     End Sub
+
+    ''' <summary>Runs the updater as the user starts it and returns the messages it showed.</summary>
+    Private Shared Function runUpdate() As List(Of String)
+        Using vWatcher As New dialogWatcher
+            ' The completion box takes any answer; should a program of e7ux's list run on this
+            ' machine meanwhile, these cancel the update instead of retrying for ever.
+            vWatcher.Answers.Enqueue(DialogResult.Cancel)
+            vWatcher.Answers.Enqueue(DialogResult.Yes)
+            Application.Run(New e7ux.frmMain)
+            Return vWatcher.Messages
+        End Using
+    End Function
 
 End Class

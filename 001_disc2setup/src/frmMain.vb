@@ -41,7 +41,8 @@ Public Class frmMain
                 ' ReadLine returns Nothing at end of file, which compares equal to String.Empty,
                 ' so both end of file and the first blank line stop reading.
                 Do Until vLine = String.Empty
-                    vScripts.Add(commandItem.createItem(vLine, lblInfo))
+                    Dim vItem As commandItem = commandItem.createItem(vLine, lblInfo)
+                    If vItem IsNot Nothing Then vScripts.Add(vItem)
                     vLine = vReader.ReadLine
                 Loop
                 vReader.Close()
@@ -166,7 +167,7 @@ Public Class frmMain
         Dim vBuf As String = String.Empty
         Dim vExistDataLine As String = String.Empty
 
-        ' Reopens the file for each name. A line matches if it contains the name anywhere, its
+        ' Reopens the file for each name. A line matches if it starts with "name=", its
         ' value is the line with "name=" removed, and the last match wins. For example,
         ' "lsdt=D:\plsdt" gives "D:\plsdt". Any error returns empty so the caller falls back.
         Try
@@ -174,7 +175,7 @@ Public Class frmMain
             vBuf = vReader.ReadLine
 
             Do Until vBuf = String.Empty
-                If vBuf.IndexOf(pDataName) >= 0 Then
+                If vBuf.StartsWith(pDataName & "=") Then
                     vExistDataLine = vBuf.Replace(pDataName & "=", String.Empty)
                 End If
                 vBuf = vReader.ReadLine

@@ -38,7 +38,7 @@ Public Class frmMain
 
 #Region "メンバー定義"
 
-    Private vBackupVersion As String = String.Empty
+    Private vBackupVersion As String = DEFAULT_BACKUP_VERSION
     Private vIsRegReset As Boolean = False
     Private vProcessList As String() = New String() {"focus", "e7c", "e7w", "e7zr", "e7zs", "e7zf", "e7or", "e7os", "e7vr", "e7vs", "e7vf", "e7utilmenu", "focusRecovery", "e7reset", "focusDataCheck.exe", "e7Proc", "focusMove.exe"}
 

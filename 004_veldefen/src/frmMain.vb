@@ -48,6 +48,16 @@ Public Class frmMain
         AddHandler Application.Idle, AddressOf OnIdle
     End Sub
 
+    Private Sub frmMain_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        ' ログを閉じる（logCtrl は Dispose で書き出す）
+        Try
+            oLog.Dispose()
+            oLog = Nothing
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
     Private Sub OnIdle(ByVal sender As Object, ByVal e As EventArgs)
         Try
             ' Only the first idle event after load gets past this point.
