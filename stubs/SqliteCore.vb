@@ -481,8 +481,14 @@ Namespace Global.SqliteStandIn
             Return vReader.GetName(ordinal)
         End Function
 
+        ''' <summary>
+        ''' An unknown name throws IndexOutOfRangeException, as OleDb and SqlClient do; Mono.Data.Sqlite
+        ''' gives -1.
+        ''' </summary>
         Public Overrides Function GetOrdinal(name As String) As Integer
-            Return vReader.GetOrdinal(name)
+            Dim ordinal As Integer = vReader.GetOrdinal(name)
+            If ordinal < 0 Then Throw New IndexOutOfRangeException(name)
+            Return ordinal
         End Function
 
         Public Overrides Function GetDataTypeName(ordinal As Integer) As String

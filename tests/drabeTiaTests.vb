@@ -53,7 +53,7 @@ Public Class drabeTiaTests
             vList.setBatchRunning()
             vList.Items(2).Selected = True
             vList.releaseBatchRunning()
-            Assert.Equal(1, vChanged)
+            Assert.Equal(2, vChanged)
             Assert.Same(vList.Items(2), vList.getSelectedItem())
 
             vList.moveListViewItem(lsListView.ListViewMoveDirection.Up)
@@ -63,6 +63,11 @@ Public Class drabeTiaTests
             Assert.False(vList.setUpDownButtonEnabled(New Button, lsListView.ListViewMoveDirection.Up).Enabled)
             vList.moveListViewItem(lsListView.ListViewMoveDirection.Down)
             Assert.Equal("c a b", rowText(vList))
+            ' チェック行が対象のとき、選択もされたチェック行も一緒に動く
+            vList.Items(1).Checked = True
+            vList.Items(2).Checked = True
+            vList.moveListViewItem(lsListView.ListViewMoveDirection.Up)
+            Assert.Equal("a b c", rowText(vList))
 
             vList.ColorLineData = colorLineItem.registColorData(Nothing, New colorLineItem(Color.Black, Color.White, Color.Yellow, Color.Navy))
             For Each vItem As ListViewItem In vList.Items
@@ -220,6 +225,8 @@ Public Class drabeTiaTests
         Assert.True(vDr.Read())
         Assert.Equal(2, dbItem.getIntField(vDr, "code", False))
         Assert.Equal("数学", dbItem.getStringField(vDr, "name", False))
+        ' 無い列は本物の OleDb と同じくエラー: Null の既定値にはならない
+        Assert.Contains("no_column", Assert.Throws(Of Exception)(Function() dbItem.getIntField(vDr, "no_column", True)).Message)
         dbItem.DestroyDB(vDr)
 
         Dim vTr = vConn.BeginTransaction()
@@ -311,12 +318,19 @@ Public Class drabeTiaTests
         Dim vDrive As String = testEnv.SystemDrive()
         Dim vFolder As String = Path.Combine(vDrive, "drabeutil")
         Dim vSjis As Encoding = Encoding.GetEncoding("Shift_JIS")
-        Dim vUtil As New util With {.MdbFolder = "drabeutil", .MdbFileName = "d.mdb", .RegistoryRoot = "Software\" & PRODUCT}
-        Directory.CreateDirectory(vFolder)
+        Dim vUtil As New util With {.MdbFolder = "drabeutil", .MdbFileName = "d.mdb", .SoundFolder = "sound", .TempFolder = "work", .RegistoryRoot = "Software\" & PRODUCT}
+        Directory.CreateDirectory(Path.Combine(vFolder, "sound"))
+        Directory.CreateDirectory(Path.Combine(vFolder, "work"))
         File.WriteAllText(Path.Combine(vFolder, "d.mdb"), "")
+        File.WriteAllText(Path.Combine(vFolder, "sound", util.LOCK_FILE_NAME), "")
+        File.WriteAllText(Path.Combine(vFolder, "work", "w.tmp"), "")
 
         Assert.Equal(vDrive & "\drabeutil", vUtil.MdbFolder)
         Assert.True(File.Exists(vUtil.getMdbPath()))
+        ' 音源・作業フォルダも相対のデータベースフォルダをドライブの下に解く
+        Assert.True(vUtil.isSystemLocked())
+        vUtil.deleteTemporaryFiles(Nothing)
+        Assert.False(File.Exists(Path.Combine(vFolder, "work", "w.tmp")))
         Assert.Equal(1, util.getProcessExitCode("/bin/false", ""))
         Assert.Equal(-2, util.getProcessExitCode(Path.Combine(vFolder, "none"), ""))
         ' Mono は窓マネージャ (_NET_ACTIVE_WINDOW) なしでは Activated を出さない: 待機画面の有効化はここで起こす
@@ -336,6 +350,9 @@ Public Class drabeTiaTests
         Assert.False(util.isSingleByteCharacters("国語"))
         Assert.Equal({"a", "b,c"}, util.SplitByComma("""a"",""b,c""", True))
         Assert.Equal("ABCDE...", util.getSubStringText("ABCDEFG", 5, "..."))
+        ' 切り捨ては 10 進で: 2 進の誤差で 1 つ下にならない
+        Assert.Equal(0.29, util.ToRoundDown(0.29, 2))
+        Assert.Equal(4.35, util.ToRoundDown(4.35, 2))
         Using vKey = vUtil.getRegistoryKey("Work")
             vKey.SetValue("Name", "drabe")
         End Using

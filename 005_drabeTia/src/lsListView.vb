@@ -28,7 +28,7 @@ Partial Public Class lsListView
 
 
     ''' <summary>
-    ''' Raised after selection or check changes, except during a batch run or inside setAllCheck.
+    ''' Raised after selection or check changes, once per setAllCheck, never during a batch run.
     ''' </summary>
     Public Event lsSelectedItemsChanged(ByVal sender As Object, ByVal e As EventArgs)
 
@@ -116,12 +116,12 @@ Partial Public Class lsListView
                 Me.Cursor = Cursors.WaitCursor
 
                 For Each li As ListViewItem In Me.Items
-                    ' When checking, the flag is cleared before the last row, so only that row's
-                    ' ItemChecked runs fully: it raises lsSelectedItemsChanged once and, with
-                    ' KeepLineStatus off, clears the selection. When unchecking, no event is
-                    ' raised.
+                    ' The flag is cleared before the last row, so only that row's ItemChecked runs
+                    ' fully: it raises lsSelectedItemsChanged once and, with KeepLineStatus off,
+                    ' clears the selection. Unchecking for a new selection (KeepLineStatus off)
+                    ' keeps the flag, as OnSelectedIndexChanged raises the event itself.
                     If li.Index = Me.Items.Count - 1 Then
-                        If pIsChecked = True Then
+                        If pIsChecked = True OrElse vIsKeepLineStatus = True OrElse Me.SelectedItems.Count = 0 Then
                             vIsProcessing = False
                         End If
 
@@ -317,6 +317,13 @@ Partial Public Class lsListView
         End If
     End Sub
 
+    ' ダブルクリックの始まり (2 回目の押下)
+    Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
+        MyBase.OnMouseDown(e)
+
+        vIsDoubleClicked = e.Clicks > 1
+    End Sub
+
     ' ダブルクリック
     Protected Overrides Sub OnDoubleClick(ByVal e As System.EventArgs)
         MyBase.OnDoubleClick(e)
@@ -387,7 +394,7 @@ Partial Public Class lsListView
     Private Function getOrderedSelectedItems(Optional ByVal pTarget As ListViewTarget = ListViewTarget.Both) As System.Collections.Specialized.OrderedDictionary
 
         ' Keys are item indexes in display order, so the first entry is the topmost row. A row
-        ' that is both selected and checked is collected only in SelectedRow mode.
+        ' that is both selected and checked is collected in either mode.
         Dim resultList As System.Collections.Specialized.OrderedDictionary = Nothing
         Dim targetType As ListViewTarget = ListViewTarget.Both
 
@@ -408,7 +415,7 @@ Partial Public Class lsListView
 
             ' それぞれ取得
             For Each li As ListViewItem In Me.Items
-                If li.Selected Then
+                If li.Selected AndAlso targetType = ListViewTarget.SelectedRow Then
                     If targetType = ListViewTarget.SelectedRow Then
                         resultList.Add(li.Index, li)
                     End If

@@ -58,9 +58,9 @@ Public Class lsNumericUpDown : Inherits System.Windows.Forms.NumericUpDown
 #End Region
 
     Private Sub lsNumericUpDown_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Enter
-        ' Selects as many characters as Value.ToString has, e.g. 4 for 1234, so typing replaces
-        ' the number.
-        Me.Select(0, Me.Value.ToString.Length)
+        ' Selects the text as shown, e.g. all 6 characters of 12,345, so typing replaces the
+        ' number.
+        Me.Select(0, Me.Text.Length)
     End Sub
 
     Private Sub lsNumericUpDown_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown

@@ -108,7 +108,7 @@ Partial Public Class lsTextBox
     Private Sub lsTextBox_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyClass.Enter
 
         ' 内容を全選択する
-        Me.SelectAll()
+        If Me.vIsFocusAndSelection = True Then Me.SelectAll()
 
     End Sub
 

@@ -137,9 +137,8 @@ Public Class util
     ''' <remarks></remarks>
     Property SoundFolder() As String
         Get
-            ' This is built on the raw field, so a relative database folder is not given the
-            ' system drive prefix here, unlike ImageFolder.
-            Return vMdbFolder & PATH_SEPARATOR & vSoundFolder
+            ' Like ImageFolder, this is built on the resolved MdbFolder.
+            Return MdbFolder & PATH_SEPARATOR & vSoundFolder
         End Get
         Set(ByVal value As String)
             vSoundFolder = value
@@ -153,9 +152,9 @@ Public Class util
     ''' <remarks></remarks>
     Property TempFolder() As String
         Get
-            ' This uses the same raw field as SoundFolder. deleteTemporaryFiles deletes every file
+            ' This is built on MdbFolder like SoundFolder. deleteTemporaryFiles deletes every file
             ' at the top of this folder.
-            Return vMdbFolder & PATH_SEPARATOR & vTmpFolder
+            Return MdbFolder & PATH_SEPARATOR & vTmpFolder
         End Get
         Set(ByVal value As String)
             vTmpFolder = value
@@ -321,9 +320,9 @@ Public Class util
             If File.Exists(execPath) Then
                 If isSingleProcess Then
                     For Each _p As Process In Process.GetProcesses
-                        ' The start is skipped when any running process has a name equal to
-                        ' execPath with its extension text removed.
-                        If _p.ProcessName = execPath.Replace(System.IO.Path.GetExtension(execPath), String.Empty) Then
+                        ' The start is skipped when any running process has the name of
+                        ' execPath's file without its extension.
+                        If _p.ProcessName = System.IO.Path.GetFileNameWithoutExtension(execPath) Then
                             Exit Sub
                         End If
                     Next
@@ -419,6 +418,7 @@ Public Class util
                 f.ExecPath = execPath
                 f.Args = args
                 f.TriggerForm = pTriggerForm
+                f.IsContinualHide = IsContinualHide
                 f.ShowDialog()
                 retCode = f.ReturnCode
             End Using
@@ -885,9 +885,9 @@ Public Class util
         ' This truncates toward zero. For example, 1.239 with 2 digits gives Floor(123.9)/100 =
         ' 1.23, and -1.239 gives Ceiling(-123.9)/100 = -1.23.
         If dValue > 0 Then
-            Return System.Math.Floor(dValue * coef) / coef
+            Return System.Math.Floor(CDec(dValue) * CDec(coef)) / coef
         Else
-            Return System.Math.Ceiling(dValue * coef) / coef
+            Return System.Math.Ceiling(CDec(dValue) * CDec(coef)) / coef
         End If
     End Function
 

@@ -498,7 +498,12 @@ Public Class studentItem
             smb.SchoolCode = modDB.getDataFromDataReader(oDr, "school_code", True, String.Empty)
             smb.SchoolName = modDB.getDataFromDataReader(oDr, "school_name", True, String.Empty)
             smb.PersonCode = modDB.getDataFromDataReader(oDr, "person_code", True, String.Empty)
-            smb.IsActive = modDB.getDataFromDataReader(oDr, "is_active", True, True)
+            ' getTestedStudents (fbTestItem) selects no is_active: its students stay active.
+            For i As Integer = 0 To oDr.FieldCount - 1
+                If oDr.GetName(i) = "is_active" Then
+                    smb.IsActive = modDB.getDataFromDataReader(oDr, "is_active", True, True)
+                End If
+            Next
 
             Return smb
 

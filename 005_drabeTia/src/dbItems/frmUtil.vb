@@ -153,7 +153,7 @@ Namespace dbItems
                 f.Text = getFormTitle(pName)
 
                 For Each iList In getListView(f)
-                    iList.GridLines = vThemeItem.IsShowGrid
+                    If Not vThemeItem Is Nothing Then iList.GridLines = vThemeItem.IsShowGrid
                 Next
 
                 If Not vThemeItem Is Nothing Then
@@ -444,10 +444,12 @@ Namespace dbItems
             ' Errors here and in the other status helpers below are swallowed, so a failing
             ' display does not interrupt the caller.
             Try
+                pProgress.Maximum = pMaxValue
                 If pProgress.Minimum > pInitialValue Then
                     pProgress.Value = pProgress.Minimum
+                Else
+                    pProgress.Value = pInitialValue
                 End If
-                pProgress.Maximum = pMaxValue
                 pProgress.Step = pStepValue
             Catch ex As Exception
                 '例外握りつぶし
