@@ -5,6 +5,9 @@ Imports Xunit
 Public Class e7uxTests
 
     Private Const FORMS_KEY As String = "Software\focus-s\focus\General\Forms"
+    ' backup.cfg and bin beside the exe (here the test host's folder)
+    Private Shared ReadOnly vBin As String = Path.Combine(Application.StartupPath, "bin")
+    Private Shared ReadOnly vCfg As String = Path.Combine(Application.StartupPath, "backup.cfg")
 
     ''' <summary>
     ''' An update as the user starts it: backup.cfg and bin beside the exe (here the test host's
@@ -12,9 +15,7 @@ Public Class e7uxTests
     ''' </summary>
     <Fact>
     Public Sub UpdateCopiesWithBackupsOnceAndResetsForms()
-        Dim vInstall As String = Path.Combine(testEnv.SystemDrive(), "Program Files", "veldefen", "focus-s")
-        Dim vBin As String = Path.Combine(Application.StartupPath, "bin")
-        Dim vCfg As String = Path.Combine(Application.StartupPath, "backup.cfg")
+        Dim vInstall As String = installFolder()
         Try
             Directory.CreateDirectory(Path.Combine(vBin, "sub"))
             File.WriteAllText(Path.Combine(vBin, "focus.exe"), "new")
@@ -33,9 +34,7 @@ Public Class e7uxTests
             Assert.False(File.Exists(Path.Combine(vInstall, "focus.1.bk.exe")))
             Assert.Null(Registry.CurrentUser.OpenSubKey(FORMS_KEY))
         Finally
-            If Directory.Exists(vBin) Then Directory.Delete(vBin, True)
-            File.Delete(vCfg)
-            If Directory.Exists(vInstall) Then Directory.Delete(vInstall, True)
+            cleanUp()
         End Try
     End Sub
 
@@ -44,9 +43,7 @@ Public Class e7uxTests
     ''' </summary>
     <Fact>
     Public Sub UpdateWithoutVersionKeepsBackupsWithTheDefaultSuffix()
-        Dim vInstall As String = Path.Combine(testEnv.SystemDrive(), "Program Files", "veldefen", "focus-s")
-        Dim vBin As String = Path.Combine(Application.StartupPath, "bin")
-        Dim vCfg As String = Path.Combine(Application.StartupPath, "backup.cfg")
+        Dim vInstall As String = installFolder()
         Try
             Directory.CreateDirectory(vBin)
             File.WriteAllText(Path.Combine(vBin, "focus.exe"), "new")
@@ -63,9 +60,7 @@ Public Class e7uxTests
             Assert.Equal("olddll", File.ReadAllText(Path.Combine(vInstall, "drabeTia.bk.exe")))
             Assert.False(File.Exists(Path.Combine(vInstall, "drabeTia.exe")))
         Finally
-            If Directory.Exists(vBin) Then Directory.Delete(vBin, True)
-            File.Delete(vCfg)
-            If Directory.Exists(vInstall) Then Directory.Delete(vInstall, True)
+            cleanUp()
         End Try
     End Sub
 
@@ -97,6 +92,17 @@ Public Class e7uxTests
                 File.Delete(vFake)
             End Try
         End Using
+    End Sub
+
+    ''' <summary>The install under the drive's Program Files.</summary>
+    Private Shared Function installFolder() As String
+        Return Path.Combine(testEnv.SystemDrive(), "Program Files", "veldefen", "focus-s")
+    End Function
+
+    Private Shared Sub cleanUp()
+        If Directory.Exists(vBin) Then Directory.Delete(vBin, True)
+        File.Delete(vCfg)
+        If Directory.Exists(installFolder()) Then Directory.Delete(installFolder(), True)
     End Sub
 
     ''' <summary>Runs the updater as the user starts it and returns the messages it showed.</summary>

@@ -32,7 +32,7 @@ Public Class reviewTests
             seed(vConn)
             Dim vViewed As String = setHosts()
             Dim vBefore As String() = Nothing
-            reviewWholeTest(Sub(f)
+            review(Of focus.frmFBAll)(Sub(f)
                                 f.numResultTo.Value = 60
                                 f.numResultFrom.Value = 30
                                 f.btnSelectionAll.PerformClick()
@@ -43,7 +43,7 @@ Public Class reviewTests
                                 f.numPrintCount.Value = 2
                                 vBefore = tempPdfs()
                                 f.btnPrintAll.PerformClick()
-                            End Sub, AGENT_MSG)
+                            End Sub, AddressOf openWholeTest, AGENT_MSG)
             Assert.Equal({"基本プリント"}, vSheets)
             assertStamped(vViewed, 1, 2)
             Assert.Equal(2, pageCount(mergedPdf(vBefore)))
@@ -63,7 +63,7 @@ Public Class reviewTests
         Try
             seed(vConn)
             Dim vViewed As String = setHosts()
-            reviewWholeTest(Sub(f)
+            review(Of focus.frmFBAll)(Sub(f)
                                 f.numResultTo.Value = 100
                                 f.numResultFrom.Value = 0
                                 f.btnSelectionAll.PerformClick()
@@ -71,7 +71,7 @@ Public Class reviewTests
                                 tick(f.dgvPrint, 0, f.colPrintCheck.Index)
                                 f.dgvPrint.CurrentCell = f.dgvPrint.Rows(1).Cells(0)
                                 f.btnPrintPreview.ContextMenuStrip.Items("mnuPreviewA").PerformClick()
-                            End Sub)
+                            End Sub, AddressOf openWholeTest)
             Assert.Equal({"基本プリント", "比例プリント"}, vSheets)
             Dim vFile As String = Directory.GetFiles(vViewed).Single()
             Assert.Equal(2, pageCount(vFile))
@@ -94,29 +94,25 @@ Public Class reviewTests
             seed(vConn)
             Dim vViewed As String = setHosts()
             Dim vBefore As String() = Nothing
-            testEnv.OnUiThread(Sub()
-                                   Using vWatcher As New dialogWatcher, vDriver As New formDriver(Of focus.frmFBPerson)(
-                                       Sub(f)
-                                           f.numResultTo.Value = 60
-                                           f.numResultFrom.Value = 0
-                                           f.btnSelectionRoom.PerformClick()
-                                           vSheets.AddRange(sheetNames(f.dgvPrint, f.colPrintQuestionName.Index))
-                                           tick(f.dgvPrint, 0, f.colPrintCheck.Index)
-                                           f.btnPrintPreview.PerformClick()
-                                           vBefore = tempPdfs()
-                                           f.btnPrintAll.PerformClick()
-                                       End Sub)
-                                       Dim vStart As New focus.frmFBPersonStart
-                                       vStart.Show()
-                                       vStart.lstTest.Items(0).Selected = True
-                                       vStudents.AddRange(vStart.lstPerson.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(3).Text))
-                                       vStart.lstPerson.Items(0).Checked = True
-                                       vStart.btnStart.PerformClick()
-                                       vStart.Close()
-                                       vDriver.Check()
-                                       Assert.Equal({AGENT_MSG}, vWatcher.Messages.Select(AddressOf messageText))
-                                   End Using
-                               End Sub)
+            review(Of focus.frmFBPerson)(Sub(f)
+                                             f.numResultTo.Value = 60
+                                             f.numResultFrom.Value = 0
+                                             f.btnSelectionRoom.PerformClick()
+                                             vSheets.AddRange(sheetNames(f.dgvPrint, f.colPrintQuestionName.Index))
+                                             tick(f.dgvPrint, 0, f.colPrintCheck.Index)
+                                             f.btnPrintPreview.PerformClick()
+                                             vBefore = tempPdfs()
+                                             f.btnPrintAll.PerformClick()
+                                         End Sub,
+                                         Sub()
+                                             Dim vStart As New focus.frmFBPersonStart
+                                             vStart.Show()
+                                             vStart.lstTest.Items(0).Selected = True
+                                             vStudents.AddRange(vStart.lstPerson.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(3).Text))
+                                             vStart.lstPerson.Items(0).Checked = True
+                                             vStart.btnStart.PerformClick()
+                                             vStart.Close()
+                                         End Sub, AGENT_MSG)
             Assert.Equal({"生徒一", "生徒二"}, vStudents)
             Assert.Equal({"基本プリント"}, vSheets)
             assertStamped(vViewed, 1)
@@ -140,30 +136,26 @@ Public Class reviewTests
             seed(vConn)
             Dim vViewed As String = setHosts()
             Dim vBefore As String() = Nothing
-            testEnv.OnUiThread(Sub()
-                                   Using vWatcher As New dialogWatcher, vDriver As New formDriver(Of focus.frmFBClass)(
-                                       Sub(f)
-                                           f.numResultTo.Value = 60
-                                           f.numResultFrom.Value = 30
-                                           vSheets.AddRange(sheetNames(f.dgvPrint, f.colPrintQuestionName.Index))
-                                           tick(f.dgvPrint, 0, f.colPrintCheck.Index)
-                                           f.dgvPrint.CurrentCell = f.dgvPrint.Rows(0).Cells(f.colPrintQuestionName.Index)
-                                           f.btnPrintPreview.PerformClick()
-                                           f.numPrintCount.Value = 2
-                                           vBefore = tempPdfs()
-                                           f.btnPrintAll.PerformClick()
-                                       End Sub)
-                                       Dim vStart As New focus.frmFBClassStart
-                                       vStart.Show()
-                                       vStart.lstTest.Items(0).Selected = True
-                                       vClasses.AddRange(vStart.lstClass.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text & " " & i.SubItems(2).Text))
-                                       vStart.lstClass.Items(0).Checked = True
-                                       vStart.btnStart.PerformClick()
-                                       vStart.Close()
-                                       vDriver.Check()
-                                       Assert.Equal({AGENT_MSG}, vWatcher.Messages.Select(AddressOf messageText))
-                                   End Using
-                               End Sub)
+            review(Of focus.frmFBClass)(Sub(f)
+                                            f.numResultTo.Value = 60
+                                            f.numResultFrom.Value = 30
+                                            vSheets.AddRange(sheetNames(f.dgvPrint, f.colPrintQuestionName.Index))
+                                            tick(f.dgvPrint, 0, f.colPrintCheck.Index)
+                                            f.dgvPrint.CurrentCell = f.dgvPrint.Rows(0).Cells(f.colPrintQuestionName.Index)
+                                            f.btnPrintPreview.PerformClick()
+                                            f.numPrintCount.Value = 2
+                                            vBefore = tempPdfs()
+                                            f.btnPrintAll.PerformClick()
+                                        End Sub,
+                                        Sub()
+                                            Dim vStart As New focus.frmFBClassStart
+                                            vStart.Show()
+                                            vStart.lstTest.Items(0).Selected = True
+                                            vClasses.AddRange(vStart.lstClass.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text & " " & i.SubItems(2).Text))
+                                            vStart.lstClass.Items(0).Checked = True
+                                            vStart.btnStart.PerformClick()
+                                            vStart.Close()
+                                        End Sub, AGENT_MSG)
             Assert.Equal({"中学 2年 1"}, vClasses)
             Assert.Equal({"基本プリント"}, vSheets)
             assertStamped(vViewed, 1)
@@ -316,21 +308,26 @@ Public Class reviewTests
 #Region "helpers"
 
     ''' <summary>
-    ''' Opens frmFBAll from its start form on the test, as the menu does, runs the steps on it and
-    ''' checks the messages shown (their text without the heading line).
+    ''' Opens a review form through its start form (pOpen plays the user there), runs the steps on
+    ''' it and checks the messages shown (their text without the heading line).
     ''' </summary>
-    Private Shared Sub reviewWholeTest(ByVal pSteps As Action(Of focus.frmFBAll), ParamArray pMessages() As String)
+    Private Shared Sub review(Of T As Form)(ByVal pSteps As Action(Of T), ByVal pOpen As Action, ParamArray pMessages() As String)
         testEnv.OnUiThread(Sub()
-                               Using vWatcher As New dialogWatcher, vDriver As New formDriver(Of focus.frmFBAll)(pSteps)
-                                   Dim vStart As New focus.frmFBAllStart
-                                   vStart.Show()
-                                   vStart.lstTest.Items(0).Selected = True
-                                   vStart.btnStart.PerformClick()
-                                   vStart.Close()
+                               Using vWatcher As New dialogWatcher, vDriver As New formDriver(Of T)(pSteps)
+                                   pOpen()
                                    vDriver.Check()
                                    Assert.Equal(pMessages, vWatcher.Messages.Select(AddressOf messageText))
                                End Using
                            End Sub)
+    End Sub
+
+    ''' <summary>全体での復習: the start form opens frmFBAll on the test, as the menu does.</summary>
+    Private Shared Sub openWholeTest()
+        Dim vStart As New focus.frmFBAllStart
+        vStart.Show()
+        vStart.lstTest.Items(0).Selected = True
+        vStart.btnStart.PerformClick()
+        vStart.Close()
     End Sub
 
     ''' <summary>
