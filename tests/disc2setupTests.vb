@@ -22,6 +22,7 @@ Public Class disc2setupTests
             File.WriteAllText(Path.Combine(vSrc, "d2s-conf.ini"), "new")
             Directory.CreateDirectory(Path.Combine(vSrc, "d2s-data", "sub"))
             File.WriteAllText(Path.Combine(vSrc, "d2s-data", "sub", "b.txt"), "data")
+            File.WriteAllText(Path.Combine(vSrc, "d2s-data", "README"), "plain")
             File.WriteAllText(Path.Combine(vSrc, "d2s-ex.sh"), "#!/bin/sh" & vbLf & "echo ""$1"" > ""$SystemDrive/d2s/ex.txt""" & vbLf)
             Process.Start("chmod", "+x """ & Path.Combine(vSrc, "d2s-ex.sh") & """").WaitForExit()
             Directory.CreateDirectory(Path.Combine(vDrive, "d2s", "olddir"))
@@ -40,6 +41,7 @@ Public Class disc2setupTests
 
             Dim vDst As String = Path.Combine(vDrive, "d2s")
             Assert.Equal("data", File.ReadAllText(Path.Combine(vDst, "data", "sub", "b.txt")))
+            Assert.Equal("plain", File.ReadAllText(Path.Combine(vDst, "data", "README")))
             Assert.Equal("readme", File.ReadAllText(Path.Combine(vDst, "readme.txt")))
             Assert.Equal("kept", File.ReadAllText(Path.Combine(vDst, "conf.ini")))
             Assert.Equal("new", File.ReadAllText(Path.Combine(vDst, "conf2.ini")))

@@ -46,6 +46,8 @@ Public Class commandItem
     Private vArg3 As String = String.Empty
     '処理中項目ラベル
     Private vLbl As Label = Nothing
+    'フォルダコピー失敗
+    Private vCopyFailed As Boolean = False
 
 
     '************************************************************************
@@ -361,11 +363,12 @@ Public Class commandItem
                 Me.ExecuteFile()
             Case COMMAND_TYPE.DirectorySelectAndCopy    'ディレクトリ選択コピー
                 ' DirectoryCopy shows its own errors and never rethrows, so the folder is recorded
-                ' in the data settings file even when the copy failed.
+                ' in the data settings file only when the copy did not fail.
+                vCopyFailed = False
                 Me.DirectoryCopy(pBar, pSl, True)
 
                 '選択したディレクトリをデータ設定ファイルに書き込む。
-                commandItem.writeDataConfig(vArg2, vArg3)
+                If vCopyFailed = False Then commandItem.writeDataConfig(vArg2, vArg3)
             Case COMMAND_TYPE.LSDTcopy
                 ' vArg2 is rewritten in place, so running the same item a second time prefixes the
                 ' base path twice. The result is used as a complete path, with no system drive
@@ -564,12 +567,12 @@ Public Class commandItem
 
                 End If
 
-                'コピー対象及びコピー先が拡張子無しの、すなわちディレクトリである場合、
+                'コピー対象がディレクトリである場合、
                 'ディレクトリとして処理する。
-                isDir = fi.Extension = String.Empty
+                isDir = (File.GetAttributes(objf) And FileAttributes.Directory) = FileAttributes.Directory
                 fi = DestroyObject(fi)
-                ' A source file whose target has no extension, such as "README", becomes an empty
-                ' folder of that name instead of being copied.
+                ' A source file without an extension, such as "README", is copied like any other
+                ' file.
                 If isDir Then
                     Directory.CreateDirectory(ipath)
                 Else
@@ -600,6 +603,7 @@ Public Class commandItem
             End If
 
         Catch ex As Exception
+            vCopyFailed = True
             MessageBox.Show("フォルダのコピー中にエラーが発生しました。" & vbCrLf & ex.Message, "focus セットアップ", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             di = DestroyObject(di)
