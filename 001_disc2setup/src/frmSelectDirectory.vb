@@ -85,7 +85,7 @@ Public Class frmSelectDirectory
             Me.Close()
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "focus セットアップ", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Finally
             vDir = DirectCast(DestroyObject(vDir), IO.DirectoryInfo)
         End Try
