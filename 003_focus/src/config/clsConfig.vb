@@ -514,7 +514,7 @@ Public Class clsConfig
             Throw New et7Exception(et7Exception.ERROR_DIV.Critical, 264, False, _
                                    "親機データベース情報の取得中にエラーが発生しました。", MessageBoxIcon.Hand, MessageBoxButtons.OK, ex)
         Finally
-            DestroyDB(Nothing, pCmd, Nothing)
+            DestroyDB(pRes, pCmd, Nothing)
             If pConn Is Nothing Then
                 DisconnectMDB(pMasterConn)
             Else
@@ -894,7 +894,7 @@ Public Class clsConfig
             Throw oEt7Ex
         Catch ex As Exception
             Throw New et7Exception(et7Exception.ERROR_DIV.Critical, 341, False, _
-                                   "成績表示設定情報の設定時にエラーが発生しました。", MessageBoxIcon.Hand, MessageBoxButtons.OK, Nothing)
+                                   "成績表示設定情報の設定時にエラーが発生しました。", MessageBoxIcon.Hand, MessageBoxButtons.OK, ex)
         Finally
             DestroyDB(Nothing, pCmd, Nothing)
         End Try
