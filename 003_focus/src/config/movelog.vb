@@ -25,7 +25,7 @@ Namespace config
                 sw = New StreamWriter(getfocusPath() & MOVELOG_FILENAME, True, Encoding.GetEncoding("Shift_JIS"))
 
                 sw.WriteLine(HEADER_MSG)
-                sw.WriteLine(Now.ToString("yyyy/MM/dd hh:mm:ss"))
+                sw.WriteLine(Now.ToString("yyyy/MM/dd HH:mm:ss"))
                 sw.WriteLine("新しいプリントデータの場所：" & pLsdtPath)
                 sw.WriteLine("新しいfocus資料の場所：" & pMaterialPath)
                 ' The separator and blank line mark where one entry ends.
