@@ -1300,7 +1300,7 @@ Public Class Contruct
 
                 End Try
             Else
-                If conn.DataSource <> cnn.DataSource Then
+                If cnn IsNot Nothing AndAlso conn.DataSource <> cnn.DataSource Then
                     Try
                         If cnn IsNot Nothing Then
                             If cnn.State <> ConnectionState.Closed Then
