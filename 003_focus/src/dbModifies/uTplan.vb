@@ -23,13 +23,13 @@ Public Class uTplan
       End If
 
       If isExecutable(pConn, "fb_period", "period_sub_name") Then
-        vCmd = pConn.CreateCommand
+        If vCmd Is Nothing Then vCmd = pConn.CreateCommand
         vCmd.CommandText = "ALTER TABLE fb_period ADD COLUMN period_sub_name text(50)"
         vCmd.ExecuteNonQuery()
       End If
 
       If isExecutable(pConn, "fb_period", "average_correct") Then
-        vCmd = pConn.CreateCommand
+        If vCmd Is Nothing Then vCmd = pConn.CreateCommand
         vCmd.CommandText = "ALTER TABLE fb_period ADD COLUMN average_correct single"
         vCmd.ExecuteNonQuery()
       End If
