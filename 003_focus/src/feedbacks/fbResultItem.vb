@@ -433,6 +433,9 @@ Namespace feedbacks
                 End If
                 Throw ex
             Finally
+                If Not Reader Is Nothing Then
+                    Reader.Close()
+                End If
                 DestroyDB(Nothing, Nothing, Tr)
             End Try
         End Sub
