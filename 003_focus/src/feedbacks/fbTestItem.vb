@@ -630,12 +630,12 @@ Public Class fbTestItem
                     vItem.Periods = getPeriodFromString(strLines, vItem.TestCode)
                     showLog(pLog, "インポート中：" & vItem.TestName)
                     vItem.addData(pConn)
-                    fbPeriodItem.bulkAddData(pConn, vItem.TestCode, TEST_DIV.Feedback, vItem.Periods)
+                    fbPeriodItem.bulkAddData(pConn, vItem.TestCode, pTestDiv, vItem.Periods)
                     showLog(pLog, "インポート完了：" & vItem.TestName)
                 End If
                 incrementProgressBar(pBar, True)
             Next
-            If lst.Count > 1 Then
+            If lst.Count > 0 Then
                 showLog(pLog, "学力調査情報のインポートが完了しました。")
             End If
         Catch ex As et7Exception
@@ -819,6 +819,8 @@ Public Class fbTestItem
             Throw ex
         Catch ex As Exception
             Throw ex
+        Finally
+            DestroyDB(dr, cmd, Nothing)
         End Try
     End Function ' getTestedStudents
     ''' <summary>
@@ -1125,7 +1127,6 @@ Public Class fbTestItem
                             ' The average is parsed with CSng under the current culture.
                             vPItem.AverageCorrect = CSng(vFields(IMPORT_RESULTDATA_FIELDS).Trim)
                             vItem.Periods.Add(vPItem)
-                            idx += 1
                             ' DoEvents lets the label repaint during the loop. It also lets other
                             ' UI events run between rows.
                             pLabel.Text = "小問データのインポート中です。しばらくお待ちください。（" & idx.ToString & "件完了）"
@@ -1537,9 +1538,8 @@ Public Class fbTestItem
                 If fb.range("A" & startIdx.ToString()).value Is Nothing Then
                     Exit Do
                 Else
-                    ' The Excel key joins columns A to E. It includes the test name in C but not
-                    ' the subject in F, while the CSV key joins fields 0, 1, 3, 4 and 5. Rows that
-                    ' differ only in F share one key here and fall into one test.
+                    ' The Excel key joins columns A to F. It includes the test name in C, while
+                    ' the CSV key joins fields 0, 1, 3, 4 and 5.
                     vKey = getKey(fb, startIdx)
                     ' Same grouping rule as the CSV path: the rows of one test must be contiguous.
                     ' A key that returns later starts a new item with the same test code.
@@ -1638,7 +1638,7 @@ Public Class fbTestItem
         End Try
     End Function ' ImportAnalyzedData
     ''' <summary>
-    ''' Each cell is read with value.ToString, and the caller checks only column A. Columns B to E
+    ''' Each cell is read with value.ToString, and the caller checks only column A. Columns B to F
     ''' must therefore be filled on every data row.
     ''' </summary>
     Private Shared Function getKey(ByVal pSheet As Object, ByVal pIdx As Integer) As String
@@ -1654,6 +1654,8 @@ Public Class fbTestItem
             sb.Append(pSheet.range("D" & pIdx.ToString()).value.ToString())
             sb.Append("-")
             sb.Append(pSheet.range("E" & pIdx.ToString()).value.ToString())
+            sb.Append("-")
+            sb.Append(pSheet.range("F" & pIdx.ToString()).value.ToString())
             Return sb.ToString
         Catch ex As Exception
             Throw ex
