@@ -100,8 +100,8 @@ Public Class frmConfig
             ' Setting SelectedIndex raises SelectedIndexChanged, which fills the detected-program
             ' labels. A stored value past the list's item count (3 for preview, 5 for print)
             ' throws here.
-            cmbPreviewProgram.SelectedIndex = clsConfig.getPrintProgramDiv(conn, clsConfig.PDF_OUTPUT_MODE.Preview)
-            cmbPrintProgram.SelectedIndex = clsConfig.getPrintProgramDiv(conn, clsConfig.PDF_OUTPUT_MODE.Print)
+            cmbPreviewProgram.SelectedIndex = clsConfig.getPrintProgramDiv(vConn, clsConfig.PDF_OUTPUT_MODE.Preview)
+            cmbPrintProgram.SelectedIndex = clsConfig.getPrintProgramDiv(vConn, clsConfig.PDF_OUTPUT_MODE.Print)
 
         Catch ex As et7Exception
             Throw ex
@@ -173,7 +173,7 @@ Public Class frmConfig
 
             ' Each combo's SelectedIndex is cast straight to PRINT_PROGRAM_DIV, so the item order
             ' in both lists must match that enum, with index 0 as automatic detection.
-            clsConfig.setPrintProgramDiv(conn, CType(cmbPreviewProgram.SelectedIndex, clsConfig.PRINT_PROGRAM_DIV), CType(cmbPrintProgram.SelectedIndex, clsConfig.PRINT_PROGRAM_DIV))
+            clsConfig.setPrintProgramDiv(vConn, CType(cmbPreviewProgram.SelectedIndex, clsConfig.PRINT_PROGRAM_DIV), CType(cmbPrintProgram.SelectedIndex, clsConfig.PRINT_PROGRAM_DIV))
             ' Set only after the save call returns without error, so a "No" answer or a failed
             ' save leaves RequireRefresh False.
             vRequireRefresh = True
