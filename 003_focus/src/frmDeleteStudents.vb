@@ -163,14 +163,16 @@ Public Class frmDeleteStudents
                 Application.DoEvents()
 
                 ' Students are deleted one at a time. If one fails, the earlier deletions stay
-                ' committed and the list is not reloaded.
-                For Each li As ListViewItem In forms.modFormCommon.getSelectedItems(lst)
-                    students.studentItem.Delete(conn, CType(li.Tag, students.studentItem).UnqCode)
-                Next
-
-                ' Reloading recounts the students against the limit and leaves nothing checked.
-                ' This matches the delete button disabled above.
-                Call localInitializeForm()
+                ' committed and the list is still reloaded.
+                Try
+                    For Each li As ListViewItem In forms.modFormCommon.getSelectedItems(lst)
+                        students.studentItem.Delete(conn, CType(li.Tag, students.studentItem).UnqCode)
+                    Next
+                Finally
+                    ' Reloading recounts the students against the limit and leaves nothing checked.
+                    ' This matches the delete button disabled above.
+                    Call localInitializeForm()
+                End Try
                 oMsg.showMessage(et7Exception.ERROR_DIV.Information, 4, False, "削除が完了しました。", MessageBoxIcon.Information, MessageBoxButtons.OK, Nothing)
             End If
 
