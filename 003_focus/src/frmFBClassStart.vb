@@ -153,7 +153,7 @@ Public Class frmFBClassStart
             oMsg.showMessage(et7Exception.ERROR_DIV.Critical, 52, False, "エラーが発生しました。", MessageBoxIcon.Error, _
                              MessageBoxButtons.OK, ex)
         Finally
-            showGuide()
+            setButtonEnabled()
         End Try
     End Sub
 
