@@ -123,6 +123,37 @@ Public Class reviewTests
     End Sub
 
     ''' <summary>
+    ''' 個人での復習 of two students: a period ticked by hand lists its sheet, and choosing the other
+    ''' student, whose rows are unticked, empties the print list.
+    ''' </summary>
+    <Fact>
+    Public Sub PersonReviewListsOnlyTheChosenStudentsSheets()
+        Dim vConn = testEnv.StartBehindLicence()
+        Dim vSheets As New List(Of String())
+        Try
+            seed(vConn)
+            review(Of focus.frmFBPerson)(Sub(f)
+                                             tick(f.dgvResult, 0, f.colFeedBack.Index)
+                                             vSheets.Add(sheetNames(f.dgvPrint, f.colPrintQuestionName.Index))
+                                             f.cmbStudents.SelectedIndex = 1
+                                             vSheets.Add(sheetNames(f.dgvPrint, f.colPrintQuestionName.Index))
+                                         End Sub,
+                                         Sub()
+                                             Dim vStart As New focus.frmFBPersonStart
+                                             vStart.Show()
+                                             vStart.lstTest.Items(0).Selected = True
+                                             vStart.lstPerson.Items(0).Checked = True
+                                             vStart.lstPerson.Items(1).Checked = True
+                                             vStart.btnStart.PerformClick()
+                                             vStart.Close()
+                                         End Sub)
+            Assert.Equal({New String() {"基本プリント"}, New String() {}}, vSheets)
+        Finally
+            endHosts(vConn)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Review per class (opened from its start form, which has no menu entry): the checked class's
     ''' rates tick period 1 as the range is entered, the print button stays enabled once the
     ''' current cell leaves the ticked box, and the print count gives two merged sets.

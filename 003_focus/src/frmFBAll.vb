@@ -962,6 +962,7 @@ Partial Public Class frmFBAll
                         cmnPreview.Tag = wQ
 
                         If CType(wRow.Cells(colPrintCheck.Index), DataGridViewCheckBoxCell).Value Then
+                            wQ = CType(wRow.Tag, questionItem)
                             If questionItem.getPDFpath(conn, wQ, questionItem.QA.Question) <> String.Empty Then
                                 wPrevCheck = True
                             End If

@@ -119,7 +119,7 @@ Public Class frmFBPerson
                 Me.cmbStudents.Items.Add(tmpStudent.Name)
             Next
             If Me.cmbStudents.Items.Count > 0 Then
-                ' Setting the index raises SelectedIndexChanged, whose handler ignores errors.
+                ' Setting the index raises SelectedIndexChanged, whose handler ignores errors while loading.
                 ' That refresh runs before localInitializeForm loads Periods, and
                 ' localInitializeForm builds the list again afterwards.
                 Me.cmbStudents.SelectedIndex = 0
@@ -201,6 +201,7 @@ Public Class frmFBPerson
         Try
             Me.Cursor = Cursors.WaitCursor
             Me.dgvResult.SuspendLayout()
+            Me.cmbStudents.Enabled = False
             Me.dgvResult.Rows.Clear()
 
             lStudent = getSelectedStudent()
@@ -277,8 +278,8 @@ Public Class frmFBPerson
                 Me.tsl.Text = _
                     "成績情報を読み込み中です。お待ちください・・・（" & _
                     (lIndex + 1).ToString & " / " & Me.vTestInfo.Periods.Count.ToString & "）"
-                ' Lets the status label repaint while the rows are being built. User input is also
-                ' handled during the loop.
+                ' Lets the status label repaint while the rows are being built. Other user input is
+                ' also handled during the loop, but the student list stays disabled until the build ends.
                 Application.DoEvents()
                 lIndex += 1
             Next
@@ -286,12 +287,14 @@ Public Class frmFBPerson
             Me.tsl.Text = String.Empty
 
             setChkBox(Me.vSelectionMode)
+            refreshPrintTab()
         Catch ex As et7Exception
             Throw ex
         Catch ex As Exception
             Throw ex
         Finally
             Me.dgvResult.ResumeLayout()
+            Me.cmbStudents.Enabled = True
             Me.Cursor = Cursors.Default
             showStatusMessage(String.Empty, Me.tsl, True)
 
@@ -925,6 +928,7 @@ Public Class frmFBPerson
                         ' selected row.
                         Me.cmnPreview.Tag = lQuestion
                         If CType(CType(lRow.Cells(Me.colPrintCheck.Index), DataGridViewCheckBoxCell).Value, Boolean) Then
+                            lQuestion = CType(lRow.Tag, questionItem)
                             '問題が存在する場合
                             If questionItem.getPDFpath(conn, lQuestion, questionItem.QA.Question) <> String.Empty Then
                                 lExistQPdf = True
@@ -984,8 +988,12 @@ Public Class frmFBPerson
             If Me.cmbStudents.SelectedIndex < 0 Then Exit Sub
             refreshResultList()
 
+        Catch ex As et7Exception
+            If Not vIsInitializing Then ex.showMessage()
         Catch ex As Exception
-
+            If Not vIsInitializing Then
+                oMsg.showMessage(et7Exception.ERROR_DIV.Critical, 52, False, "エラーが発生しました。", MessageBoxIcon.Error, MessageBoxButtons.OK, ex)
+            End If
         End Try
     End Sub
 
