@@ -54,6 +54,7 @@ Partial Public Class frmFBAll
             wKey = getUserRegistory("General\" & REG_FEEDBACK_ALL)
             wKey.SetValue("From", numResultFrom.Value.ToString)
             wKey.SetValue("To", numResultTo.Value.ToString)
+            wKey.Close()
 
             e.Cancel = forms.modFormCommon.FinalizeForm(Me, e) '共通版
 
@@ -115,6 +116,7 @@ Partial Public Class frmFBAll
                 numResultFrom.Value = CInt(wValue)
             End If
             wValue = wKey.GetValue("To", INITIAL_RESULT_TO).ToString
+            wKey.Close()
             If IsNumeric(wValue) AndAlso CInt(wValue) >= 0 AndAlso CInt(wValue) <= 100 Then
                 numResultTo.Value = CInt(wValue)
             End If

@@ -78,6 +78,7 @@ Public Class frmFBPerson
             ' skipped and the close is not cancelled, because the exception is ignored.
             regUser.SetValue("From", Me.numResultFrom.Value.ToString)
             regUser.SetValue("To", Me.numResultTo.Value.ToString)
+            regUser.Close()
             ' FinalizeForm's result decides whether the close is cancelled.
             e.Cancel = FinalizeForm(Me, e)
         Catch ex As Exception
@@ -164,6 +165,7 @@ Public Class frmFBPerson
                 End If
             End If
             ptnRate = regUser.GetValue("To", INITIAL_RESULT_TO).ToString
+            regUser.Close()
             If IsNumeric(ptnRate) Then
                 If CType(ptnRate, Integer) >= 0 AndAlso CType(ptnRate, Integer) <= 100 Then
                     Me.numResultTo.Value = CType(ptnRate, Integer)

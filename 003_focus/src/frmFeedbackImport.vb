@@ -58,6 +58,8 @@ Public Class frmFeedbackImport
             End If
         Catch ex As Exception
 
+        Finally
+            If oReg IsNot Nothing Then oReg.Close()
         End Try
 
     End Sub
@@ -95,6 +97,8 @@ Public Class frmFeedbackImport
             Throw ex
         Catch ex As Exception
             Throw ex
+        Finally
+            If oReg IsNot Nothing Then oReg.Close()
         End Try
     End Sub
 

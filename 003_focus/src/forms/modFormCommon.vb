@@ -89,6 +89,7 @@ Namespace forms
                 End If
 
                 rCrnt = CType(CInt(reg.GetValue("State", stMaxmized)), FormWindowState)
+                reg.Close()
                 ' Only Maximized is honoured. Minimized or any other stored state opens as Normal,
                 ' so a form is never restored minimized.
                 If rCrnt = FormWindowState.Maximized Then
@@ -346,6 +347,7 @@ Namespace forms
                 End If
 
                 reg.SetValue("State", CInt(rCrnt).ToString, RegistryValueKind.String)
+                reg.Close()
 
                 ' Panel sizes are saved in every state, including maximized.
                 For Each p As System.Windows.Forms.Panel In getPanel(f)
@@ -432,6 +434,7 @@ Namespace forms
             ' key.
             pPn.Width = CInt(reg.GetValue(pPn.Name & "_w", pPn.Width))
             pPn.Height = CInt(reg.GetValue(pPn.Name & "_h", pPn.Height))
+            reg.Close()
 
             Return pPn
 
@@ -449,6 +452,7 @@ Namespace forms
 
             reg.SetValue(pPn.Name & "_w", pPn.Width.ToString, RegistryValueKind.String)
             reg.SetValue(pPn.Name & "_h", pPn.Height.ToString, RegistryValueKind.String)
+            reg.Close()
 
         End Sub
 
