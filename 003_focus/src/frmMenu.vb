@@ -121,7 +121,9 @@ Public Class frmMenu
             ' When the file does not exist, the current background is kept as it is.
             If System.IO.File.Exists(lblText) Then
                 '存在した場合のみ
+                Dim oldImage As System.Drawing.Image = Me.BackgroundImage
                 Me.BackgroundImage = System.Drawing.Image.FromFile(lblText)
+                If oldImage IsNot Nothing Then oldImage.Dispose()
             End If
 
         Catch ex As Exception
