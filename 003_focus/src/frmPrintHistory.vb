@@ -71,7 +71,8 @@ Public Class frmPrintHistory
             ' them again.
             If cmbSch.Items.Count > 0 Then cmbSch.SelectedIndex = 0
 
-            ' When no teacher data comes back, the method ends here and no sorter is installed.
+            ' When no teacher data comes back, the teacher combo stays empty and the sorter is
+            ' still installed.
             vlResult = teacherItem.getAllData(conn)
             If vlResult IsNot Nothing Then
                 Dim oTeacherItem As teacherItem
@@ -91,7 +92,7 @@ Public Class frmPrintHistory
                 cmbTeacher.Tag = vlTeacher
                 If cmbTeacher.Items.Count > 0 Then cmbTeacher.SelectedIndex = 0
             Else
-                Exit Sub
+                cmbTeacher.Tag = vlTeacher
             End If
 
             If lst.ListViewItemSorter Is Nothing Then
