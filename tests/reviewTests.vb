@@ -213,6 +213,7 @@ Public Class reviewTests
                                    Using vWatcher As New dialogWatcher, vDriver As New formDriver(Of Form)(Nothing)
                                        Dim f As New focus.frmPrintPoint
                                        f.Show()
+                                       Assert.True(f.btnPrintPreview.Enabled)
                                        f.lstTest.Items(0).Selected = True
                                        f.btnPrintPreview.PerformClick()
                                        vBefore = tempPdfs()

@@ -43,6 +43,7 @@ Public Class frmPrintPoint
             refreshTestList()
 
             ' 先頭のテストを選択状態にする
+            If lstTest.Items.Count > 0 Then lstTest.Items(0).Selected = True
             lstTest.Select()
 
             setButtonEnabled()
