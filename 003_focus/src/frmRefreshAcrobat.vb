@@ -39,6 +39,7 @@ Public Class frmRefreshAcrobat
 
         Finally
             ' Runs on every pass, including a skipped or failed restart.
+            RemoveHandler Application.Idle, AddressOf Me.OnIdle
             Me.Close()
         End Try
     End Sub
