@@ -21,9 +21,8 @@ Module modPublic
 
             'Inspectionクラスにメンバ変数と公開されたDisposeメソッドがあるか調べる
             pType = p.GetType()
-            ' Only a public instance Dispose declared on the object's own type counts. One that is
-            ' only inherited does not trigger disposal.
-            minfo = pType.GetMember("Dispose", Reflection.MemberTypes.Method, Reflection.BindingFlags.IgnoreCase Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly Or Reflection.BindingFlags.Public)
+            ' A public instance Dispose on the object's own type or a base class counts.
+            minfo = pType.GetMember("Dispose", Reflection.MemberTypes.Method, Reflection.BindingFlags.IgnoreCase Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public)
 
             'Inspectionクラスに内部動作する情報が存在する場合はDispose手続きを呼び出す
             If minfo.Length > 0 Then DirectCast(p, IDisposable).Dispose()

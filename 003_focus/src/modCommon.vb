@@ -730,11 +730,10 @@ Module modCommon
                 Return Nothing
             End If
             objType = p.GetType()
-            ' Only a public instance method named Dispose that the runtime type declares itself
-            ' counts, in any letter case. One inherited from a base class is not found, and the
-            ' object is then left undisposed. A type that declares Dispose must also implement
+            ' Only a public instance method named Dispose on the runtime type or a base class
+            ' counts, in any letter case. A type that has Dispose must also implement
             ' IDisposable, or the cast below throws.
-            members = objType.GetMember("Dispose", System.Reflection.MemberTypes.Method, Reflection.BindingFlags.DeclaredOnly Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.IgnoreCase)
+            members = objType.GetMember("Dispose", System.Reflection.MemberTypes.Method, Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.IgnoreCase)
             If members.Length > 0 Then
                 CType(p, IDisposable).Dispose()
             End If
@@ -894,7 +893,12 @@ Module modCommon
         Catch ex As Exception
             Throw ex
         Finally
-
+            If q IsNot Nothing Then
+                q.Dispose()
+            End If
+            If p IsNot Nothing Then
+                p.Dispose()
+            End If
         End Try
     End Sub
 

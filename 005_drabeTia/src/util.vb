@@ -642,11 +642,9 @@ Public Class util
             mfo = pt.GetMember("Dispose",
                                        MemberTypes.Method,
                                        BindingFlags.IgnoreCase Or
-                                        BindingFlags.DeclaredOnly Or
                                         BindingFlags.Instance Or
                                         BindingFlags.Public)
-            ' DeclaredOnly limits the search to a public Dispose declared on the runtime type
-            ' itself, so a type that only inherits Dispose is not disposed here. IgnoreCase also
+            ' A public Dispose on the runtime type or a base class counts. IgnoreCase also
             ' lets a method named "dispose" match. A match on a type that does not implement
             ' IDisposable makes the cast below throw.
             If mfo.Length > 0 Then
@@ -781,7 +779,12 @@ Public Class util
         Catch ex As Exception
             Throw (ex)
         Finally
-
+            If pQueue IsNot Nothing Then
+                pQueue.Dispose()
+            End If
+            If pServer IsNot Nothing Then
+                pServer.Dispose()
+            End If
         End Try
 
     End Sub
