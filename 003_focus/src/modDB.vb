@@ -43,8 +43,10 @@ Module modDB
 			Try
 				dbModifies.dbModifyLaunch.Execute(pConn)
 			Catch ex As et7Exception
+				pConn.Dispose()
 				Throw ex
 			Catch ex As Exception
+				pConn.Dispose()
 				Throw New et7Exception(et7Exception.ERROR_DIV.Critical, 354, False, "データベースの更新に失敗しました。", MessageBoxIcon.Error, MessageBoxButtons.OK, ex)
 			End Try
 
