@@ -237,8 +237,9 @@ Namespace prints
 				' insert runs.
 				iCmd = modDB.setDbParameter(iCmd, "p_seq_no", getMaxSeqNo(pConn, vPrintDate.Date) + 1)
 				iCmd = modDB.setDbParameter(iCmd, "p_subject_code", vSubjectCode)
-				' SchLvl, TargetSchLvl and Teacher are all dereferenced while the parameters are
-				' built. Each must be set before calling, or the insert is never run.
+				' SchLvl and Teacher are dereferenced while the parameters are built. Each must be
+				' set before calling, or the insert is never run. A TargetSchLvl of Nothing is
+				' stored as 0, meaning no class target.
 				iCmd = modDB.setDbParameter(iCmd, "p_sch_level_code", vSchLvl.getSchLevelCode)
 				iCmd = modDB.setDbParameter(iCmd, "p_division_code", vDivisionCode)
 				iCmd = modDB.setDbParameter(iCmd, "p_section_code", vSectionCode)
@@ -252,7 +253,11 @@ Namespace prints
 				iCmd = modDB.setDbParameter(iCmd, "p_division_name", vDivisionName)
 				iCmd = modDB.setDbParameter(iCmd, "p_section_name", vSectionName)
 				iCmd = modDB.setDbParameter(iCmd, "p_question_name", vQuestionName)
-				iCmd = modDB.setDbParameter(iCmd, "p_target_sch_level", vTargetSchLvl.getSchLevelCode)
+				If vTargetSchLvl Is Nothing Then
+					iCmd = modDB.setDbParameter(iCmd, "p_target_sch_level", 0)
+				Else
+					iCmd = modDB.setDbParameter(iCmd, "p_target_sch_level", vTargetSchLvl.getSchLevelCode)
+				End If
 				iCmd = modDB.setDbParameter(iCmd, "p_target_class", vTargetClassName)
 				iCmd = modDB.setDbParameter(iCmd, "p_target_unq_code", vTargetUnqCode)
 				iCmd = modDB.setDbParameter(iCmd, "p_test_code", vTestCode)
@@ -476,7 +481,7 @@ Namespace prints
 				End If
 				vQuestionName = pQuestion.Name
 				' The target's school level and class are copied from the pupil record. If no
-				' pupil is found, TargetSchLvl stays Nothing, which addData dereferences.
+				' pupil is found, TargetSchLvl stays Nothing, which addData stores as 0.
 				iTarget = students.studentItem.getData(pConn, pTargetUnqCode)
 				If Not iTarget Is Nothing Then
 					vTargetSchLvl = iTarget.SchoolLevel
