@@ -21,7 +21,7 @@ Public Class printCtrl
             End If
 
             ret = New printItem(conn)
-            ret.EntryDateTime = Now.ToString("yyyy-MM-dd-hh-mm-ss")
+            ret.EntryDateTime = Now.ToString("yyyy-MM-dd-HH-mm-ss")
             ret.StudentInfo = pstInfo
             ret.SubjectCode = pSubjectInfo.Subject.SubjectCode
             ret.SubjectName = pSubjectInfo.Subject.Name
@@ -73,7 +73,7 @@ Public Class printCtrl
             End If
 
             ret = New printItem(conn)
-            ret.EntryDateTime = Now.ToString("yyyy-MM-dd-hh-mm-ss")
+            ret.EntryDateTime = Now.ToString("yyyy-MM-dd-HH-mm-ss")
             ret.StudentInfo = pStInfo
             ret.SubjectCode = pQuesitionInfo.SubjectCode
             ret.SchLvlCode = pQuesitionInfo.SchLvlCode
@@ -121,7 +121,7 @@ Public Class printCtrl
                 Return ret
             Else
                 ret = New printItem(conn)
-                ret.EntryDateTime = Now.ToString("yyyy-MM-dd-hh-mm-ss")
+                ret.EntryDateTime = Now.ToString("yyyy-MM-dd-HH-mm-ss")
                 ' Group tests are not tied to a student.
                 ret.StudentInfo = Nothing
                 ret.SubjectCode = pTestInfo.SubjectCode
