@@ -707,6 +707,19 @@ Namespace prints
                                                   myUnder)
                         End If
 
+                        myUnder.SetFontAndSize(myBasefont, 12)
+
+                        '分野, 単元 (Landscape)
+                        If Not mySectionItem Is Nothing Then
+                            ' Section name runs down the column 20 points left of the division
+                            ' name, at x = 777.
+                            setTextForLandScape(myLoc.TxtX + myReader.GetPageSize(myPageNo).Left + 27 - 20,
+                                                  myLoc.TxtY + myReader.GetPageSize(myPageNo).Bottom + 87,
+                                                  FEED_INTERVAL,
+                                                  modCommon.ByteCutStringMain(mySectionItem.Name, MAX_SECTION_NAME_LENGTH_LANDSCAPE),
+                                                  myUnder)
+                        End If
+
                         myUnder.SetFontAndSize(myBasefont, 11)
                     End If
 
