@@ -154,6 +154,12 @@ Namespace students
             If s.IndexOf("その他") = 0 Then
                 Return SCHOOL_CODE.Other
             End If
+            If s.IndexOf("すべて") = 0 Then
+                Return SCHOOL_CODE.All
+            End If
+            If s.IndexOf("卒業生") = 0 Then
+                Return SCHOOL_CODE.High
+            End If
         End Function
         Public Shared Function getLevelCode(ByVal s As String) As Integer
             If s.IndexOf("年") > 0 Then
