@@ -24,6 +24,11 @@ Namespace Global.SqliteStandIn
         ' True for OleDb: the SQL is Jet SQL and parameters go by position.
         Friend ReadOnly JetDialect As Boolean
 
+        Shared Sub New()
+            ' The Jet function the code's SQL calls that SQLite does not have.
+            SqliteFunction.RegisterFunction(GetType(JetIsNumeric))
+        End Sub
+
         Protected Sub New(connectionString As String, jetDialect As Boolean)
             Me.JetDialect = jetDialect
             Me.ConnectionString = connectionString
@@ -616,6 +621,16 @@ Namespace Global.SqliteStandIn
             Dim text As String = TryCast(value, String)
             If text IsNot Nothing Then Return Date.Parse(text, CultureInfo.InvariantCulture)
             Return Date.FromOADate(Convert.ToDouble(value, CultureInfo.InvariantCulture))
+        End Function
+    End Class
+
+    ''' <summary>Jet's IsNumeric(x): -1 (True) when x reads as a number, else 0.</summary>
+    <SqliteFunction(Name:="IsNumeric", Arguments:=1, FuncType:=FunctionType.Scalar)>
+    Public Class JetIsNumeric
+        Inherits SqliteFunction
+
+        Public Overrides Function Invoke(args() As Object) As Object
+            Return If(Microsoft.VisualBasic.IsNumeric(args(0)), -1, 0)
         End Function
     End Class
 

@@ -88,9 +88,10 @@ Public Class studentCtrl
         Try
 
             vCmd = pConn.CreateCommand()
-            ' CLng makes MAX compare numbers rather than text, so "10" ranks above "9". Every
-            ' unq_code must convert to a number or the query fails.
-            vCmd.CommandText = "SELECT MAX(CLng(unq_code)) AS maxidx FROM t_student "
+            ' CLng makes MAX compare numbers rather than text, so "10" ranks above "9". An
+            ' unq_code that does not convert to a number is left out.
+            vCmd.CommandText = "SELECT MAX(CLng(unq_code)) AS maxidx FROM t_student " & _
+                 "WHERE IsNumeric(unq_code) <> 0 "
             vReader = vCmd.ExecuteReader()
 
             ' When no row is read, control falls past the Try and the function returns the Long
@@ -301,8 +302,7 @@ Public Class studentCtrl
             vCmd = pConn.CreateCommand()
             vCmd.CommandText = "SELECT * FROM t_student "
 
-            ' pIsActive takes effect only together with a non-empty pWhere. With no pWhere, every
-            ' pupil is returned, withdrawn ones included.
+            ' pIsActive limits the result to pupils in study, with or without pWhere.
             If pWhere <> String.Empty Then
                 If pIsActive = True Then
                     vCmd.CommandText = vCmd.CommandText & " WHERE is_active = True AND "
@@ -312,6 +312,8 @@ Public Class studentCtrl
 
                 vCmd.CommandText = vCmd.CommandText & pWhere
 
+            ElseIf pIsActive = True Then
+                vCmd.CommandText = vCmd.CommandText & " WHERE is_active = True "
             End If
 
             ' Default order is school, grade, class, then seat number.
