@@ -566,7 +566,7 @@ Namespace students
                         If TypeName(lDR.Item(i)) = "Date" Then
                             lBuf.Append(CDate(lDR.Item(i)).ToString("yyyy/MM/dd"))
                         Else
-                            lBuf.Append(lDR.Item(i).ToString())
+                            lBuf.Append(lDR.Item(i).ToString().Replace("""", """"""))
                         End If
                         lBuf.Append("""")
                     Next
