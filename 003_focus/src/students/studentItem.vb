@@ -235,12 +235,12 @@ Public Class studentItem
             trn.Commit()
 
         Catch ex As et7Exception
-            trn.Rollback()
+            If trn IsNot Nothing Then trn.Rollback()
 
             Throw ex
 
         Catch ex As Exception
-            trn.Rollback()
+            If trn IsNot Nothing Then trn.Rollback()
             Throw ex
         Finally
             ' pConn is not handed to DestroyDB, so the caller keeps ownership of the connection
@@ -375,12 +375,12 @@ Public Class studentItem
 
             ' Any failure undoes the flag changes and the delete as well, so the student never
             ' loses the previous row without getting the new one.
-            trn.Rollback()
+            If trn IsNot Nothing Then trn.Rollback()
             Throw ex
 
         Catch ex As Exception
 
-            trn.Rollback()
+            If trn IsNot Nothing Then trn.Rollback()
             Throw ex
 
         Finally

@@ -290,12 +290,12 @@ Public Class progressItem
                 myTransaction.Commit()
             End If
         Catch ex As et7Exception
-            If pTr Is Nothing Then
+            If pTr Is Nothing AndAlso myTransaction IsNot Nothing Then
                 myTransaction.Rollback()
             End If
             Throw ex
         Catch ex As Exception
-            If pTr Is Nothing Then
+            If pTr Is Nothing AndAlso myTransaction IsNot Nothing Then
                 myTransaction.Rollback()
             End If
             Throw ex
@@ -346,12 +346,12 @@ Public Class progressItem
                 myTransaction.Commit()
             End If
         Catch ex As et7Exception
-            If pTr Is Nothing Then
+            If pTr Is Nothing AndAlso myTransaction IsNot Nothing Then
                 myTransaction.Rollback()
             End If
             Throw ex
         Catch ex As Exception
-            If pTr Is Nothing Then
+            If pTr Is Nothing AndAlso myTransaction IsNot Nothing Then
                 myTransaction.Rollback()
             End If
             Throw ex
@@ -377,10 +377,10 @@ Public Class progressItem
             AddData(pConn, myTransaction)
             myTransaction.Commit()
         Catch ex As et7Exception
-            myTransaction.Rollback()
+            If myTransaction IsNot Nothing Then myTransaction.Rollback()
             Throw ex
         Catch ex As Exception
-            myTransaction.Rollback()
+            If myTransaction IsNot Nothing Then myTransaction.Rollback()
             Throw ex
         Finally
             DestroyDB(Nothing, Nothing, myTransaction)
