@@ -206,9 +206,9 @@ Namespace subjects
 
         ''' <summary>
         ''' Replaces a test's fb_period rows with the given units. All rows for the test code and
-        ''' kind are deleted, then one row per item is inserted inside a transaction. An empty list
+        ''' kind are deleted, then one row per item is inserted, all inside one transaction. An empty list
         ''' leaves the test with no units. Every element must be an intPeriodItem, or the loop cast
-        ''' throws and the inserts are rolled back.
+        ''' throws and the delete and inserts are rolled back.
         ''' </summary>
         Public Shared Sub copyToFB(ByVal pConn As OleDb.OleDbConnection, ByVal pTestCode As Integer, ByVal pTestDiv As fbTestItem.TEST_DIV, ByVal pItems As ArrayList)
             Dim cmd As OleDb.OleDbCommand = Nothing
@@ -216,7 +216,10 @@ Namespace subjects
             Dim sbSQL As StringBuilder = Nothing
 
             Try
+                tr = pConn.BeginTransaction
+
                 cmd = pConn.CreateCommand
+                cmd.Transaction = tr
                 cmd.CommandText = _
                 "DELETE FROM fb_period " _
                 & "WHERE test_code = @p_test_code " _
@@ -225,11 +228,9 @@ Namespace subjects
                 cmd = modDB.setDbParameter(cmd, "p_test_div", CInt(pTestDiv))
                 cmd.ExecuteNonQuery()
 
-                ' The delete command is released here because a new command is created for the
-                ' transaction.
+                ' The delete command is released here, and a new command in the same transaction
+                ' is created for the inserts.
                 modDB.DestroyDB(Nothing, cmd, Nothing)
-
-                tr = pConn.BeginTransaction
 
                 cmd = pConn.CreateCommand
                 ' OleDb rejects a command on a connection with a pending transaction unless the
