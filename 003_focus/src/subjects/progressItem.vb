@@ -7,7 +7,7 @@ Public Class progressItem
     ''' <summary>
     ''' Number of comma-separated fields a CSV row must have for ImportInfo to accept it.
     ''' </summary>
-    Public Const ITEMS_COUNT_CURRENT As Integer = 10
+    Public Const ITEMS_COUNT_CURRENT As Integer = 2 + (3 - CInt(STEP_LEVEL.Learning) + 1)
 
     Private vProgressCode As Integer = progressItem.BASIC_PATTERN_CODE
     Public Property ProgressCode As Integer
