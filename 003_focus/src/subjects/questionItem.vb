@@ -461,6 +461,7 @@ Public Class questionItem
             ' returns Nothing when there are none.
             vSb.Append("question_code > @p_question_code AND ")
             vSb.Append("step = @p_step ")
+            vSb.Append("ORDER BY question_code ")
 
             vCmd = pConn.CreateCommand()
             vCmd.CommandText = vSb.ToString
@@ -759,7 +760,7 @@ Public Class questionItem
                 Return Nothing
             End If
 
-            vRet = questionItem.getQuestionData(modPublic.conn _
+            vRet = questionItem.getQuestionData(pConn _
                                                             , pSection.SubjectCode _
                                                             , pSection.SchLvlCode _
                                                             , pSection.DivisionCode _
