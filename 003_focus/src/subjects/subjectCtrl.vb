@@ -163,7 +163,7 @@ Public Class subjectCtrl
             sql.Append("FROM m_subject,m_division,m_section,m_question ")
             sql.Append("WHERE ")
 
-            ' Joins the four tables on subject, division and section codes. The filters below
+            ' Joins the four tables on subject, division and section codes and school level. The filters below
             ' narrow the result to one question at one step.
             sql.Append("m_division.subject_code = m_subject.subject_code AND ")
             sql.Append("m_section.subject_code = m_subject.subject_code AND ")
@@ -171,6 +171,8 @@ Public Class subjectCtrl
             sql.Append("m_section.division_code = m_division.division_code AND ")
             sql.Append("m_question.division_code = m_division.division_code AND ")
             sql.Append("m_question.section_code = m_section.section_code AND ")
+            sql.Append("m_question.sch_level = m_division.sch_level_code AND ")
+            sql.Append("m_section.sch_level = m_division.sch_level_code AND ")
 
             sql.Append("m_subject.subject_code = @p_subject_code AND ")
             sql.Append("m_division.division_code = @p_division_code AND ")
