@@ -264,7 +264,7 @@ Public Class textbookItem
 
             cmd = pConn.CreateCommand
             sqlWhere = New StringBuilder
-            sqlWhere.Append("SELECT m_textbook.subject_code,m_textbook.textbook_code,m_textbook.textbook_name ")
+            sqlWhere.Append("SELECT DISTINCT m_textbook.subject_code,m_textbook.textbook_code,m_textbook.textbook_name ")
             sqlWhere.Append("FROM m_textbook,t_textbook ")
             sqlWhere.Append("WHERE m_textbook.subject_code = t_textbook.subject_code AND ")
             sqlWhere.Append("m_textbook.textbook_code = t_textbook.textbook_code ")
