@@ -338,10 +338,10 @@ Public Class userInfo
             tr.Commit()
 
         Catch ex4eAppExcept As et7Exception
-            tr.Rollback()
+            If tr Is Nothing = False Then tr.Rollback()
             Throw ex4eAppExcept
         Catch ex As Exception
-            tr.Rollback()
+            If tr Is Nothing = False Then tr.Rollback()
             Throw New et7Exception(et7Exception.ERROR_DIV.Critical, 293, , "ユーザー情報の更新時にエラーが発生しました。", MessageBoxIcon.Error, , ex)
         Finally
             modDB.DestroyDB(Nothing, Nothing, tr)
