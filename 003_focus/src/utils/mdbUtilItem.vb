@@ -130,7 +130,7 @@ Public Class mdbUtilItem
     Public Shared Sub RecoveryFromRecent()
         Dim oFile As System.IO.FileInfo = Nothing
 
-        ' All errors are ignored, so a missing backup or a failed copy reports nothing to the
+        ' A missing backup is skipped and reports nothing, but a failed copy is passed to the
         ' caller.
         Try
             oFile = New System.IO.FileInfo(getWindowsDrive() & "\focus\backup\" & BACKUP_MDB_NAME)
@@ -139,6 +139,7 @@ Public Class mdbUtilItem
                 oFile.CopyTo(getDefaultMdbPath, True)
             End If
         Catch ex As Exception
+            Throw ex
         Finally
             DestroyObject(oFile)
         End Try
