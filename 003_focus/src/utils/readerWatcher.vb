@@ -80,6 +80,7 @@ Public Class readerWatcher
     ''' <remarks></remarks>
     Public Sub StartWatching()
         vTimWatch.Interval = INTERVAL
+        RemoveHandler vTimWatch.Tick, AddressOf timerTick
         AddHandler vTimWatch.Tick, AddressOf timerTick
         vTimWatch.Start()
 
