@@ -519,8 +519,8 @@ Public Class themeItem
         Try
             ' System colours are looked up on each call, so they follow the current Windows colour
             ' scheme.
-            iColor_Font = ColorTranslator.ToWin32(Color.FromKnownColor(KnownColor.WindowText))
-            iColor_Border = ColorTranslator.ToWin32(Color.FromKnownColor(KnownColor.WindowFrame))
+            iColor_Font = Color.FromKnownColor(KnownColor.WindowText).ToArgb()
+            iColor_Border = Color.FromKnownColor(KnownColor.WindowFrame).ToArgb()
 
             oCmd = pConn.CreateCommand
 
@@ -625,7 +625,7 @@ Public Class themeItem
             oThemeItem = New themeItem
 
             '現在選択中のメニュー情報を取得する
-            oCmd = conn.CreateCommand()
+            oCmd = pConn.CreateCommand()
             ' The first row of m_config holds the current theme. With no row, AppCode stays 0 and
             ' theme 0 is loaded.
             oCmd.CommandText = "SELECT app_code FROM m_config "
@@ -637,7 +637,7 @@ Public Class themeItem
 
             ' A missing theme row propagates as warning 7, so no themeItem is returned in that
             ' case.
-            oThemeItem.getAppData(oThemeItem.AppCode, conn)
+            oThemeItem.getAppData(oThemeItem.AppCode, pConn)
 
             getThemeInfo = oThemeItem
         Catch ex1 As et7Exception
