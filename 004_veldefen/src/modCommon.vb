@@ -417,9 +417,10 @@ Module modCommon
     End Function
 
     ''' <summary>
-    ''' Disposes p only when its runtime type itself declares a public instance method named
-    ''' Dispose, matched case-insensitively. Because of DeclaredOnly, an inherited Dispose is
-    ''' not found. Always returns Nothing, so callers write x = DestroyObject(x) to clear their
+    ''' Disposes p when it implements IDisposable, or when its runtime type itself declares a
+    ''' public instance method named Dispose, matched case-insensitively. Because of
+    ''' DeclaredOnly, the member lookup does not find an inherited Dispose. Always returns
+    ''' Nothing, so callers write x = DestroyObject(x) to clear their
     ''' own reference.
     ''' </summary>
     Public Function DestroyObject(ByVal p As Object) As Object
@@ -437,7 +438,7 @@ Module modCommon
                          Or System.Reflection.BindingFlags.Public _
                          Or System.Reflection.BindingFlags.Instance _
                          Or System.Reflection.BindingFlags.DeclaredOnly)
-                If mi.Length > 0 Then
+                If mi.Length > 0 OrElse TypeOf p Is System.IDisposable Then
                     ' The cast requires p to implement IDisposable. A type with a Dispose
                     ' method but without IDisposable makes this throw InvalidCastException.
                     DirectCast(p, System.IDisposable).Dispose()
