@@ -115,7 +115,7 @@ Public Class ListViewItemComparer
                     vy = CInt(yy.SubItems(_column).Text)
                 End If
 
-                icom = vx - vy
+                icom = CLng(vx) - vy
 
             ' 日時として比較する
             Case ComparerMode.DateTime
@@ -154,7 +154,7 @@ Public Class ListViewItemComparer
             'Tagプロパティを数値として比較する
             Case ComparerMode.TagInteger
                 '計算結果をicomに保存
-                icom = CInt(xx.Tag) - CInt(yy.Tag)
+                icom = CLng(CInt(xx.Tag)) - CInt(yy.Tag)
 
             ' Any other mode goes to specialCompare, which returns 0 unless overridden, so all
             ' such rows compare equal.
