@@ -37,6 +37,10 @@ Namespace dbItems.dbModifies
         ''' オブジェクト削除時に呼び出す処理です
         ''' </summary>
         Public Sub Dispose() Implements IDisposable.Dispose
+            If vCmd IsNot Nothing Then
+                vCmd.Dispose()
+                vCmd = Nothing
+            End If
             Me.Finalize()
         End Sub
     End Class
