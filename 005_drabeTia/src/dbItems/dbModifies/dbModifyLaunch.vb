@@ -14,13 +14,14 @@ Namespace dbItems.dbModifies
             Try
                 If pItems Is Nothing = False Then
                     ' Items run in list order, and each must be a dbModifyBase. Any exception ends
-                    ' the loop silently, so later steps are skipped and the caller is not told. A
+                    ' the loop and is passed on to the caller, so later steps are skipped. A
                     ' Nothing list does nothing.
                     For Each m As dbModifyBase In pItems
                         m.Execute(pConn)
                     Next
                 End If
             Catch ex As Exception
+                Throw
 
             End Try
         End Sub
