@@ -97,6 +97,7 @@ Namespace dbItems.ole
                     ' reported apart from a login failure.
                     dbModifyLaunch.Execute(pConn, pDbModifies)
                 Catch ex As Exception
+                    pConn.Dispose()
                     Throw New Exception("データベースの更新に失敗しました。" & ex.Message)
                 End Try
                 Return pConn
