@@ -98,7 +98,7 @@ Public Class lsDataGridView
         End If
         ' The modifier bits are masked off, so Shift+Enter and Ctrl+Enter are handled as Enter
         ' too.
-        If (keyData And Keys.KeyCode) = Keys.Enter Then
+        If (keyData And Keys.KeyCode) = Keys.Enter AndAlso Me.CurrentCell IsNot Nothing Then
 
             Dim vCol As Integer = Me.CurrentCell.ColumnIndex
             Dim vRow As Integer = Me.CurrentCell.RowIndex
@@ -136,7 +136,7 @@ Public Class lsDataGridView
             vIsOperatingKey = False
             Return False
         End If
-        If e.KeyCode = Keys.Enter Then
+        If e.KeyCode = Keys.Enter AndAlso Me.CurrentCell IsNot Nothing Then
             If isLastCell() AndAlso vCursorRoll <> CURSOR_ROLL.NotRolling Then
                 RollingCell()
             Else
