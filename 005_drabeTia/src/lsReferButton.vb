@@ -6,8 +6,8 @@ Partial Public Class lsReferButton
     Inherits System.Windows.Forms.Button
 
     ''' <summary>
-    ''' This is the default caption. Text is overridden to read and write only this field, so the
-    ''' base Text is never assigned here.
+    ''' This is the default caption. Text is overridden to read this field, and its setter also
+    ''' passes the value to the base Text.
     ''' </summary>
     Private vText As String = "参照"
     Private vTextBox As System.Windows.Forms.TextBox = Nothing
@@ -47,6 +47,7 @@ Partial Public Class lsReferButton
         End Get
         Set(ByVal value As String)
             vText = value
+            MyBase.Text = value
         End Set
     End Property
 
