@@ -953,8 +953,8 @@ Partial Public Class frmFBAll
 
     Private Sub dgvPrint_CellValueChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvPrint.CellValueChanged
         Dim wQ As questionItem = Nothing
-        Dim wPrevCheck As Boolean = False
-        Dim wANoCheck As Boolean = False
+        Dim wExistQPdf As Boolean = False
+        Dim wExistAPdf As Boolean = False
 
         Try
             If e.ColumnIndex = colPrintCheck.Index Then
@@ -966,17 +966,17 @@ Partial Public Class frmFBAll
                         If CType(wRow.Cells(colPrintCheck.Index), DataGridViewCheckBoxCell).Value Then
                             wQ = CType(wRow.Tag, questionItem)
                             If questionItem.getPDFpath(conn, wQ, questionItem.QA.Question) <> String.Empty Then
-                                wPrevCheck = True
+                                wExistQPdf = True
                             End If
                             If questionItem.getPDFpath(conn, wQ, questionItem.QA.Answer) <> String.Empty Then
-                                wANoCheck = True
+                                wExistAPdf = True
                             End If
                         End If
                     End If
 
                 Next
-                mnuPrintQ.Enabled = wPrevCheck
-                mnuPrintA.Enabled = wANoCheck
+                mnuPrintQ.Enabled = wExistQPdf
+                mnuPrintA.Enabled = wExistAPdf
                 ' "Both" needs both sheet types to be printable, while btnPrintAll needs only one
                 ' of them.
                 mnuPrintBoth.Enabled = (mnuPrintQ.Enabled AndAlso mnuPrintA.Enabled)
