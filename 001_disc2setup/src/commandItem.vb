@@ -456,7 +456,6 @@ Public Class commandItem
 
         Dim di As DirectoryInfo = Nothing
         Dim ipath As String = String.Empty
-        Dim isDir As Boolean = False
         Dim sb As StringBuilder = Nothing
         Dim i As Integer = 0
 
@@ -567,29 +566,22 @@ Public Class commandItem
 
                 End If
 
-                'コピー対象がディレクトリである場合、
-                'ディレクトリとして処理する。
-                isDir = (File.GetAttributes(objf) And FileAttributes.Directory) = FileAttributes.Directory
                 fi = DestroyObject(fi)
                 ' A source file without an extension, such as "README", is copied like any other
                 ' file.
-                If isDir Then
-                    Directory.CreateDirectory(ipath)
-                Else
-                    File.Copy(objf, ipath, True)
+                File.Copy(objf, ipath, True)
 
-                    '[2010/09/14] ・ ファイル属性から「読み取り専用」属性を取り除く。
-                    Dim cpi As FileInfo = New FileInfo(ipath)
+                '[2010/09/14] ・ ファイル属性から「読み取り専用」属性を取り除く。
+                Dim cpi As FileInfo = New FileInfo(ipath)
 
-                    ' File.Copy carries the source attributes over, so a read-only source gives a
-                    ' read-only copy, cleared here.
-                    If cpi.Exists = True _
-                        AndAlso (cpi.Attributes And FileAttributes.ReadOnly) > 0 Then
-                        cpi.Attributes = cpi.Attributes Xor FileAttributes.ReadOnly
-                    End If
-
-                    cpi = DestroyObject(cpi)
+                ' File.Copy carries the source attributes over, so a read-only source gives a
+                ' read-only copy, cleared here.
+                If cpi.Exists = True _
+                    AndAlso (cpi.Attributes And FileAttributes.ReadOnly) > 0 Then
+                    cpi.Attributes = cpi.Attributes Xor FileAttributes.ReadOnly
                 End If
+
+                cpi = DestroyObject(cpi)
 
                 If pBar IsNot Nothing Then
                     stepProgress(pBar, pSl, "ファイルコピー：" & ipath)
