@@ -39,7 +39,8 @@ Public Class e7uxTests
     End Sub
 
     ''' <summary>
-    ''' backup.cfg without a ver line: the replaced files are kept with the default suffix .bk.
+    ''' backup.cfg without a ver line: the replaced files are kept with the default suffix .bk. A
+    ''' subfolder that the install lacks is made.
     ''' </summary>
     <Fact>
     Public Sub UpdateWithoutVersionKeepsBackupsWithTheDefaultSuffix()
@@ -48,6 +49,8 @@ Public Class e7uxTests
             Directory.CreateDirectory(vBin)
             File.WriteAllText(Path.Combine(vBin, "focus.exe"), "new")
             File.WriteAllText(Path.Combine(vBin, "drabeTia.dll"), "newdll")
+            Directory.CreateDirectory(Path.Combine(vBin, "newtool"))
+            File.WriteAllText(Path.Combine(vBin, "newtool", "t.dll"), "t")
             File.WriteAllText(vCfg, "reset=false" & vbCrLf)
             Directory.CreateDirectory(vInstall)
             File.WriteAllText(Path.Combine(vInstall, "focus.exe"), "old")
@@ -59,18 +62,21 @@ Public Class e7uxTests
             Assert.Equal("old", File.ReadAllText(Path.Combine(vInstall, "focus.bk.exe")))
             Assert.Equal("olddll", File.ReadAllText(Path.Combine(vInstall, "drabeTia.bk.exe")))
             Assert.False(File.Exists(Path.Combine(vInstall, "drabeTia.exe")))
+            Assert.Equal("t", File.ReadAllText(Path.Combine(vInstall, "newtool", "t.dll")))
         Finally
             cleanUp()
         End Try
     End Sub
 
     ''' <summary>
-    ''' A native process named focus stands in for the running program: Retry asks again, Cancel
+    ''' A native process named as a program of the list stands in for it: Retry asks again, Cancel
     ''' asks to confirm, Yes ends the updater before it reads anything.
     ''' </summary>
-    <Fact>
-    Public Sub UpdateRefusesWhileAFocusProgramRuns()
-        Dim vFake As String = Path.Combine(Path.GetDirectoryName(testEnv.SystemDrive()), "focus")
+    <Theory>
+    <InlineData("focus")>
+    <InlineData("focusDataCheck")>
+    Public Sub UpdateRefusesWhileAFocusProgramRuns(ByVal pName As String)
+        Dim vFake As String = Path.Combine(Path.GetDirectoryName(testEnv.SystemDrive()), pName)
         File.Copy("/bin/sleep", vFake, True)
 
         Using vProc As Process = Process.Start(New ProcessStartInfo(vFake, "60") With {.UseShellExecute = False})

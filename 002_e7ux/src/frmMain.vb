@@ -40,7 +40,7 @@ Public Class frmMain
 
     Private vBackupVersion As String = DEFAULT_BACKUP_VERSION
     Private vIsRegReset As Boolean = False
-    Private vProcessList As String() = New String() {"focus", "e7c", "e7w", "e7zr", "e7zs", "e7zf", "e7or", "e7os", "e7vr", "e7vs", "e7vf", "e7utilmenu", "focusRecovery", "e7reset", "focusDataCheck.exe", "e7Proc", "focusMove.exe"}
+    Private vProcessList As String() = New String() {"focus", "e7c", "e7w", "e7zr", "e7zs", "e7zf", "e7or", "e7os", "e7vr", "e7vs", "e7vf", "e7utilmenu", "focusRecovery", "e7reset", "focusDataCheck", "e7Proc", "focusMove"}
 
 #End Region
 
@@ -369,6 +369,8 @@ CANCEL_UPDATE:
                 parentFi = Nothing
             End Try
 
+            ' A subfolder that is new in this update is made first.
+            Directory.CreateDirectory(Path.GetDirectoryName(dstPath))
             parentFi = New FileInfo(srcPath)
             ' A failure here is rethrown. That stops the whole update, and files copied earlier
             ' stay replaced.
