@@ -154,6 +154,41 @@ Public Class reviewTests
     End Sub
 
     ''' <summary>
+    ''' The print menus follow the ticked sheets while no row is selected (as after Ctrl+click on the
+    ''' selected row), in the three review forms: 全選択 enables them with no error, unticking each disables them.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintMenusFollowTheTickedSheetsWithNoRowSelected()
+        Dim vConn = testEnv.StartBehindLicence()
+        Dim vEnabled As New List(Of Boolean)
+        Dim vSteps As Action(Of DataGridView, Integer, ToolStripMenuItem) = Sub(pGrid, pColumn, pPrintQ)
+                                                                                pGrid.ClearSelection()
+                                                                                pGrid.ContextMenuStrip.Items("mnuCheckAll").PerformClick()
+                                                                                vEnabled.Add(pPrintQ.Enabled)
+                                                                                For Each vRow As DataGridViewRow In pGrid.Rows
+                                                                                    vRow.Cells(pColumn).Value = False
+                                                                                Next
+                                                                                vEnabled.Add(pPrintQ.Enabled)
+                                                                            End Sub
+        Try
+            seed(vConn)
+            review(Of focus.frmFBAll)(Sub(f)
+                                          f.btnSelectionAll.PerformClick()
+                                          vSteps(f.dgvPrint, f.colPrintCheck.Index, f.mnuPrintQ)
+                                      End Sub, AddressOf openWholeTest)
+            review(Of focus.frmFBPerson)(Sub(f)
+                                             f.btnSelectionRoom.PerformClick()
+                                             vSteps(f.dgvPrint, f.colPrintCheck.Index, f.mnuPrintQ)
+                                         End Sub, Sub() startOnFirst(New focus.frmFBPersonStart, "lstPerson"))
+            review(Of focus.frmFBClass)(Sub(f) vSteps(f.dgvPrint, f.colPrintCheck.Index, f.mnuPrintQ),
+                                        Sub() startOnFirst(New focus.frmFBClassStart, "lstClass"))
+            Assert.Equal({True, False, True, False, True, False}, vEnabled)
+        Finally
+            endHosts(vConn)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Review per class (opened from its start form, which has no menu entry): the checked class's
     ''' rates tick period 1 as the range is entered, the print button stays enabled once the
     ''' current cell leaves the ticked box, and the print count gives two merged sets.
@@ -360,6 +395,18 @@ Public Class reviewTests
         vStart.lstTest.Items(0).Selected = True
         vStart.btnStart.PerformClick()
         vStart.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Plays the user of a start form: the test and the first student or class of the list named
+    ''' pList are chosen, then 開始.
+    ''' </summary>
+    Private Shared Sub startOnFirst(ByVal pStart As Form, ByVal pList As String)
+        pStart.Show()
+        CType(pStart.Controls.Find("lstTest", True)(0), ListView).Items(0).Selected = True
+        CType(pStart.Controls.Find(pList, True)(0), ListView).Items(0).Checked = True
+        CType(pStart.Controls.Find("btnStart", True)(0), Button).PerformClick()
+        pStart.Close()
     End Sub
 
     ''' <summary>

@@ -960,8 +960,10 @@ Partial Public Class frmFBAll
             If e.ColumnIndex = colPrintCheck.Index Then
                 For Each wRow As DataGridViewRow In dgvPrint.Rows
                     If Not cmnPreview.Visible Then
-                        wQ = CType(dgvPrint.SelectedRows(0).Tag, questionItem)
-                        cmnPreview.Tag = wQ
+                        If dgvPrint.SelectedRows.Count > 0 Then
+                            wQ = CType(dgvPrint.SelectedRows(0).Tag, questionItem)
+                            cmnPreview.Tag = wQ
+                        End If
 
                         If CType(wRow.Cells(colPrintCheck.Index), DataGridViewCheckBoxCell).Value Then
                             wQ = CType(wRow.Tag, questionItem)

@@ -807,18 +807,23 @@ Public Class frmFBClass
         Try
             If e.ColumnIndex = colPrintCheck.Index Then
                 'チェックボックス
+                mnuPrintQ.Enabled = False
+                mnuPrintA.Enabled = False
                 For Each vRow As DataGridViewRow In dgvPrint.Rows
                     ' The Tag is not changed while the preview menu is open, so an open menu keeps
                     ' the worksheet it was opened for.
                     If Not cmnPreview.Visible Then
-                        vQuestion = CType(dgvPrint.SelectedRows(0).Tag, focus.subjects.questionItem)
-                        cmnPreview.Tag = vQuestion
-                        ' These flags are only switched on here, never off. Once a worksheet with
-                        ' a file has been seen, they stay enabled until reset elsewhere.
-                        If Not mnuPrintQ.Enabled Then
+                        If dgvPrint.SelectedRows.Count > 0 Then
+                            vQuestion = CType(dgvPrint.SelectedRows(0).Tag, focus.subjects.questionItem)
+                            cmnPreview.Tag = vQuestion
+                        End If
+                        vQuestion = CType(vRow.Tag, focus.subjects.questionItem)
+                        ' The flags start off above and are switched on by each ticked worksheet
+                        ' that has a file.
+                        If Not mnuPrintQ.Enabled AndAlso CBool(vRow.Cells(colPrintCheck.Index).Value) Then
                             mnuPrintQ.Enabled = (Global.focus.subjects.questionItem.getPDFpath(conn, vQuestion, Global.focus.subjects.questionItem.QA.Question) = String.Empty) = False
                         End If
-                        If Not mnuPrintA.Enabled Then
+                        If Not mnuPrintA.Enabled AndAlso CBool(vRow.Cells(colPrintCheck.Index).Value) Then
                             mnuPrintA.Enabled = (Global.focus.subjects.questionItem.getPDFpath(conn, vQuestion, Global.focus.subjects.questionItem.QA.Answer) = String.Empty) = False
                         End If
                         If mnuPrintQ.Enabled AndAlso mnuPrintA.Enabled Then

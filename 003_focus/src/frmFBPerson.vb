@@ -925,10 +925,12 @@ Public Class frmFBPerson
                     '右クリックの場合
                     If Not Me.cmnPreview.Visible Then
                         '現在の問題をメニューに持たせる
-                        lQuestion = CType(Me.dgvPrint.SelectedRows(0).Tag, questionItem)
-                        ' The preview menu uses this question. It is always taken from the
-                        ' selected row.
-                        Me.cmnPreview.Tag = lQuestion
+                        If Me.dgvPrint.SelectedRows.Count > 0 Then
+                            lQuestion = CType(Me.dgvPrint.SelectedRows(0).Tag, questionItem)
+                            ' The preview menu uses this question. It is always taken from the
+                            ' selected row.
+                            Me.cmnPreview.Tag = lQuestion
+                        End If
                         If CType(CType(lRow.Cells(Me.colPrintCheck.Index), DataGridViewCheckBoxCell).Value, Boolean) Then
                             lQuestion = CType(lRow.Tag, questionItem)
                             '問題が存在する場合
