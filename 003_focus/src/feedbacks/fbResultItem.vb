@@ -513,14 +513,15 @@ Namespace feedbacks
             Try
                 Cmd = pConn.CreateCommand
 
-                ' Removes this pupil's rows for every period and every test division under this
-                ' test code.
+                ' Removes this pupil's rows for every period of this test code and test division.
                 Cmd.CommandText = "DELETE FROM fb_result " & _
                                     "WHERE unq_code = @p_unq_code " & _
-                                    "AND test_code = @p_test_code "
+                                    "AND test_code = @p_test_code " & _
+                                    "AND test_div = @p_test_div "
 
                 Cmd = setDbParameter(Cmd, "p_unq_code", pStudentItem.UnqCode)
                 Cmd = setDbParameter(Cmd, "p_test_code", pTestItem.TestCode)
+                Cmd = setDbParameter(Cmd, "p_test_div", pTestItem.TestDiv)
 
                 Cmd.ExecuteNonQuery()
 
