@@ -258,7 +258,10 @@ Namespace subjects
             Dim sbSQL As StringBuilder = Nothing
 
             Try
+                tr = pConn.BeginTransaction
+
                 cmd = pConn.CreateCommand
+                cmd.Transaction = tr
                 cmd.CommandText = _
                 "DELETE FROM t_review " _
                 & "WHERE test_code = @p_test_code " _
@@ -268,8 +271,6 @@ Namespace subjects
                 cmd.ExecuteNonQuery()
 
                 modDB.DestroyDB(Nothing, cmd, Nothing)
-
-                tr = pConn.BeginTransaction
 
                 cmd = pConn.CreateCommand
                 cmd.Transaction = tr
