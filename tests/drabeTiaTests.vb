@@ -327,6 +327,9 @@ Public Class drabeTiaTests
 
         Assert.Equal(vDrive & "\drabeutil", vUtil.MdbFolder)
         Assert.True(File.Exists(vUtil.getMdbPath()))
+        ' 絶対パスのデータベースフォルダにはドライブを付けない
+        vUtil.MdbFolder = vFolder
+        Assert.Equal(Path.Combine(vFolder, "d.mdb"), vUtil.getMdbPath())
         ' 音源・作業フォルダも相対のデータベースフォルダをドライブの下に解く
         Assert.True(vUtil.isSystemLocked())
         vUtil.deleteTemporaryFiles(Nothing)

@@ -979,12 +979,11 @@ Public Class util
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function getMdbPath() As String
-        ' The raw folder field is always placed under the system drive here, without the
-        ' getSuppliedPath resolution that MdbFolder applies.
-        If File.Exists(getWindowsDrive() & System.IO.Path.DirectorySeparatorChar & vMdbFolder & System.IO.Path.DirectorySeparatorChar & vMdbFileName) Then
-            Return getWindowsDrive() & System.IO.Path.DirectorySeparatorChar & vMdbFolder & System.IO.Path.DirectorySeparatorChar & vMdbFileName
+        ' MdbFolder places a relative folder under the system drive and keeps an absolute one.
+        If File.Exists(MdbFolder & System.IO.Path.DirectorySeparatorChar & vMdbFileName) Then
+            Return MdbFolder & System.IO.Path.DirectorySeparatorChar & vMdbFileName
         Else
-            Throw New Exception("データベースファイル[" & getWindowsDrive() & System.IO.Path.DirectorySeparatorChar & vMdbFolder & System.IO.Path.DirectorySeparatorChar & vMdbFileName & "]がありません。")
+            Throw New Exception("データベースファイル[" & MdbFolder & System.IO.Path.DirectorySeparatorChar & vMdbFileName & "]がありません。")
         End If
 
     End Function
