@@ -222,6 +222,8 @@ Public Class frmMain
 
         Catch ex As Exception
             Return String.Empty
+        Finally
+            DestroyDB(vReader, vCmd)
         End Try
     End Function
 End Class
